@@ -1,0 +1,317 @@
+Imports System.ComponentModel
+Imports System.IO
+Imports System.Xml
+
+Public Class DejZas
+
+    Private WithEvents BGW1 As New BackgroundWorker
+    Dim chyba As String = ""
+    Dim kontrXml As New KontrolaXml
+    Dim Progress As New Progress
+
+    Public Event EndDejZas(ByVal zasoby As List(Of DataZasoby), ByVal chyba As String)
+
+    Private Function DejPoleZasob(ByVal xlname As String) As List(Of DataZasoby)
+        '----------------------------
+        'získání vyexportovaného poli
+        '----------------------------
+        Dim poleZas As New List(Of DataZasoby)
+
+
+        Dim sFileName As String = Directory.GetCurrentDirectory & "\xml\response\" & xlname & ".xml"
+        Dim pocetZas As Integer = 0
+
+        If File.Exists(sFileName) Then
+            Dim Id As String = ""
+            Dim Kod As String = ""
+            Dim Ean As String = ""
+            Dim Typ As String = ""
+            Dim Name As String = ""
+            Dim Sklad As String = ""
+            Dim ObjNazev As String = ""
+            Dim Mnoz As String = ""
+            Dim IdDod As String = ""
+
+
+            Dim bId, bKod, bEan, bTyp, bName, bObjDod, bSklad, bObjNazev As Boolean
+            Dim bStock, bStorage, bMnoz, jeoh As Boolean
+            bId = False
+            bKod = False
+            bEan = False
+            bTyp = False
+            bName = False
+            bObjDod = False
+            bSklad = False
+            bObjNazev = False
+            bStock = False
+            bStorage = False
+            bMnoz = False
+            jeoh = False
+
+
+            Using reader As XmlReader = XmlReader.Create(sFileName)
+                'prochazet cely dokument
+                While reader.Read
+
+                    'TEXT
+                    If reader.NodeType = XmlNodeType.Text Then
+                        If bId = True Then Id = reader.Value
+                        If bKod = True Then Kod = reader.Value
+                        If bEan = True Then Ean = reader.Value
+                        If bName = True Then Name = reader.Value
+                        If bTyp = True Then Typ = reader.Value
+                        If bSklad = True Then Sklad = reader.Value
+                        If bMnoz = True Then ObjNazev = reader.Value
+                        If bStock = True Then Mnoz = reader.Value
+                        If bObjNazev = True Then IdDod = reader.Value
+                    End If
+
+                    'ELEMENTY
+                    If reader.NodeType = XmlNodeType.Element Then
+                        'STK-ID
+                        If jeoh And reader.Name = "stk:id" Then bId = True
+                        'STK-CODE
+                        If jeoh And reader.Name = "stk:code" Then bKod = True
+                        'STK-EAN
+                        If jeoh And reader.Name = "stk:EAN" Then bEan = True
+                        'STK-stockType
+                        If jeoh And reader.Name = "stk:stockType" Then bTyp = True
+
+                        'STK-name
+                        If jeoh And reader.Name = "stk:name" Then bName = True
+
+                        'STK-storage
+                        If jeoh And reader.Name = "stk:storage" Then bStorage = True
+                        'TYP-ids
+                        If jeoh And bStorage And reader.Name = "typ:ids" Then bSklad = True
+
+                        'STK-supplier = dodavatel
+                        If jeoh And reader.Name = "stk:supplier" Then bObjDod = True
+                        'TYP-id
+                        If jeoh And bObjDod And reader.Name = "typ:id" Then bObjNazev = True
+
+                        'STK-orderName
+                        If jeoh And reader.Name = "stk:orderName" Then bMnoz = True
+                        'STK-count
+                        If jeoh And reader.Name = "stk:count" Then bStock = True
+
+                        'STK-stockHeader
+                        If reader.Name = "stk:stockHeader" Then jeoh = True
+                    End If
+
+                    'ELEMENTY KONEC
+                    If reader.NodeType = XmlNodeType.EndElement Then
+                        'STK-code
+                        If reader.Name = "stk:code" Then bKod = False
+                        'STK-EAN
+                        If reader.Name = "stk:EAN" Then bEan = False
+                        'STK-Id
+                        If reader.Name = "stk:id" Then bId = False
+                        'STK-stockType
+                        If reader.Name = "stk:stockType" Then bTyp = False
+                        'STK-name
+                        If reader.Name = "stk:name" Then bName = False
+                        'TYP-id
+                        If reader.Name = "typ:ids" And bStorage Then bSklad = False
+                        'STK-storage
+                        If reader.Name = "stk:storage" Then bStorage = False
+                        'TYP-id
+                        If reader.Name = "typ:id" And bObjDod Then bObjNazev = False
+                        'TYP-dodavatel
+                        If reader.Name = "stk:supplier" Then bObjDod = False
+                        'STK-orderName
+                        If reader.Name = "stk:orderName" Then bMnoz = False
+                        'STK-count
+                        If reader.Name = "stk:count" Then bStock = False
+
+                        'stock header
+                        If reader.Name = "stk:stockHeader" Then
+                            'definování objektu
+                            jeoh = False
+                            Dim znacka As New DataZasoby
+
+                            'naplnění objektu
+                            znacka.Id = Id
+                            znacka.Kod = Kod
+                            znacka.Ean = Ean
+                            znacka.Typ = Typ
+                            znacka.Name = Name
+                            znacka.Sklad = Sklad
+                            znacka.ObjNazev = ObjNazev
+                            znacka.Mnozstvi = Mnoz
+                            znacka.IdDod = IdDod
+
+                            'přidání do pole
+                            poleZas.Add(znacka)
+
+                            pocetZas = pocetZas + 1
+
+                            'vymazat proměnné
+                            Id = "" : Kod = "" : Ean = "" : Typ = "" : Name = "" : Sklad = "" : ObjNazev = "" : Mnoz = "" : IdDod = ""
+                        End If
+                    End If
+                End While
+            End Using
+
+        Else
+            chyba = "Nenalezen soubor s vyexportovanými zásobami."
+        End If
+
+        Return poleZas
+    End Function
+
+
+    Private Sub BGW1_DoWork(sender As Object, e As DoWorkEventArgs) Handles BGW1.DoWork
+        '--------------------------------
+        'metoda pro spuštění druhotného vlákna
+        '--------------------------------
+        Dim sett As New XmlWriterSettings
+        Dim pathPohoda As String = e.Argument(0)
+        Dim ZakIc As String = e.Argument(1)
+        Dim database As String = e.Argument(2)
+        Dim nameUziv As String = e.Argument(3)
+        Dim passUziv As String = e.Argument(4)
+        Dim sklad As String = e.Argument(5)
+        Dim kod As String = e.Argument(6)
+        Dim ean As String = e.Argument(7)
+
+        Dim xlName = "dejZasoby"
+        Dim xlVbn = False
+
+        'nastavení / začátek tvoření souboru
+        sett.Indent = True
+        Using writer As XmlWriter = XmlWriter.Create(Directory.GetCurrentDirectory() & "\xml\" & xlName & ".xml", sett)
+            'DEKLARACE
+            writer.WriteStartDocument()
+
+            'HLAVICKA
+            'část 1 - začátek
+            writer.WriteStartElement("dat", "dataPack", "http://www.stormware.cz/schema/version_2/data.xsd")
+            writer.WriteAttributeString("xmlns", "ftr", Nothing, "http://www.stormware.cz/schema/version_2/filter.xsd")
+            writer.WriteAttributeString("xmlns", "lStk", Nothing, "http://www.stormware.cz/schema/version_2/list_stock.xsd")
+            writer.WriteAttributeString("xmlns", "typ", Nothing, "http://www.stormware.cz/schema/version_2/type.xsd")
+            writer.WriteAttributeString("id", "dejZasoby")
+            writer.WriteAttributeString("ico", ZakIc)
+            writer.WriteAttributeString("application", Application.ProductName)
+            writer.WriteAttributeString("version", "2.0")
+            writer.WriteAttributeString("note", "Získání seznamu zásob")
+
+            'část 1 - začátek
+            writer.WriteStartElement("dat", "dataPackItem", Nothing)
+            writer.WriteAttributeString("id", "dejZasoby")
+            writer.WriteAttributeString("version", "2.0")
+
+            'část 2 - začátek
+            writer.WriteStartElement("lStk", "listStockRequest", Nothing)
+            writer.WriteAttributeString("version", "2.0")
+            writer.WriteAttributeString("stockVersion", "2.0")
+
+
+            If Not kod = "" Then
+                'podle kódu
+                For i = 0 To kod.Length - 1
+                    writer.WriteStartElement("lStk", "requestStock", Nothing)
+                    writer.WriteStartElement("ftr", "filter", Nothing)
+                    writer.WriteStartElement("ftr", "code", Nothing)
+                    writer.WriteValue(CStr(kod(i)))
+                    writer.WriteEndElement()
+                    If Not sklad = "" Then
+                        writer.WriteStartElement("ftr", "store", Nothing)
+                        writer.WriteStartElement("typ", "ids", Nothing)
+                        writer.WriteValue(sklad)
+                        writer.WriteEndElement()
+                        writer.WriteEndElement()
+                    End If
+                    writer.WriteEndElement()
+                    writer.WriteEndElement()
+                Next
+            ElseIf Not ean = "" Then
+                'podle eanu
+                For i = 0 To ean.Length - 1
+                    writer.WriteStartElement("lStk", "requestStock", Nothing)
+                    writer.WriteStartElement("ftr", "filter", Nothing)
+                    writer.WriteStartElement("ftr", "EAN", Nothing)
+                    writer.WriteValue(CStr(ean(i)))
+                    writer.WriteEndElement()
+                    If Not sklad = "" Then
+                        writer.WriteStartElement("ftr", "store", Nothing)
+                        writer.WriteStartElement("typ", "ids", Nothing)
+                        writer.WriteValue(sklad)
+                        writer.WriteEndElement()
+                        writer.WriteEndElement()
+                    End If
+                    writer.WriteEndElement()
+                    writer.WriteEndElement()
+                Next
+            Else
+                'bez kódu / eanu
+                writer.WriteStartElement("lStk", "requestStock", Nothing)
+                writer.WriteStartElement("ftr", "filter", Nothing)
+                If Not sklad = "" Then
+                    writer.WriteStartElement("ftr", "store", Nothing)
+                    writer.WriteStartElement("typ", "ids", Nothing)
+                    writer.WriteValue(sklad)
+                    writer.WriteEndElement()
+                    writer.WriteEndElement()
+                End If
+                writer.WriteEndElement()
+                writer.WriteEndElement()
+            End If
+
+            writer.WriteEndElement()
+            writer.WriteEndElement()
+            writer.WriteEndElement()
+
+            'KONEC
+            writer.WriteEndDocument()
+            writer.Close()
+        End Using
+        kontrXml.DejIni(xlName, database)
+        chyba = kontrXml.VolejPohodu(xlName, pathPohoda, nameUziv, passUziv, xlVbn)
+
+        'vrací pole
+        e.Result = DejPoleZasob(xlName)
+    End Sub
+
+
+    Private Sub BGW1_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BGW1.RunWorkerCompleted
+        '--------------------------------
+        'konec druh vlákna
+        '--------------------------------
+        'zkrytí progressbar
+        Progress.Hide()
+
+        RaiseEvent EndDejZas(e.Result, chyba)
+    End Sub
+
+
+    Public Sub dejZasoby(ByVal pathPohoda As String, ByVal icZak As String, ByVal database As String, ByVal nameUziv As String, ByVal passUziv As String, ByVal sklad As String, ByVal poleKodu As Object, ByVal poleEan As Object)
+        '---------------------------------------
+        'nastartování druhého vlákna + progressbar
+        '---------------------------------------
+        If Not pathPohoda = "" Then
+            'progressbar
+            Progress.ShowIn(ProgressBarStyle.Marquee, "Načítám zásoby", "Načítám seznam zásob ze software Pohoda.", "", "")
+            'background progress
+            Dim poleArg(7) As String
+            poleArg(0) = pathPohoda 'cesta pohody
+            poleArg(1) = icZak 'ičo zákazníka
+            poleArg(2) = database 'název databaze
+            poleArg(3) = nameUziv 'jméno uživatele
+            poleArg(4) = passUziv 'heslo uživatele
+            poleArg(5) = sklad 'výchozí sklad
+            If Not IsNothing(poleKodu) Then 'pole kódů
+                poleArg(6) = poleKodu
+            Else
+                poleArg(6) = ""
+            End If
+            If Not IsNothing(poleEan) Then 'pole eanů
+                poleArg(7) = poleEan
+            Else
+                poleArg(7) = ""
+            End If
+            BGW1.RunWorkerAsync(poleArg)
+        End If
+    End Sub
+
+End Class

@@ -1,0 +1,170 @@
+Imports Shell32
+''' <summary>
+''' Watch window. A BackgroundWorker polls the device folder, and when a .dat file appears the
+''' window closes and the main form starts an automatic import.
+''' </summary>
+Public Class Naslouchat
+    Private konec As Boolean = False
+    Private newFile As Boolean = False
+    ''' <summary>
+    ''' Sets newFile once any item name contains ".dat", ignoring case. It never clears the flag;
+    ''' only Load and BKonec do.
+    ''' </summary>
+    Private Sub SeeFile()
+        If path1 <> "" Then
+            Try
+                If dropBox Then
+                    For i = 0 To System.IO.Directory.GetFiles(path1).Count - 1
+                        Dim polozka As String = System.IO.Directory.GetFiles(path1).GetValue(i)
+                        Dim soubor As String = polozka.Substring(polozka.LastIndexOf("\") + 1)
+                        If soubor.ToLower.Contains(".dat") Then
+                            newFile = True
+                        End If
+                    Next
+                Else
+                    Dim shellType = Type.GetTypeFromProgID("Shell.Application")
+                    Dim shell = Activator.CreateInstance(shellType)
+                    Dim sdilfolder As Shell32.Folder = shellType.InvokeMember("NameSpace", System.Reflection.BindingFlags.InvokeMethod, Nothing, shell, New Object() {path1})
+                    Runtime.InteropServices.Marshal.ReleaseComObject(shell)
+                    Dim pocetPolozek = sdilfolder.Items.Count - 1
+                    For Each item As FolderItem In sdilfolder.Items()
+                        Dim soubor As String = item.Name
+                        If item.Name.ToString.ToLower.Contains(".dat") Then
+                            newFile = True
+                        End If
+                    Next
+                End If
+
+
+            Catch ex As Exception
+                MessageBox.Show("Nahlášena chyba: " & ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
+        End If
+    End Sub
+    ''' <summary>
+    ''' Waits up to cas seconds in 100 ms steps, pulsing the label and polling for files. It ends
+    ''' early when konec is set.
+    ''' </summary>
+    Private Sub Wait(ByVal cas As Integer)
+        Dim start As DateTime = DateTime.Now
+        Dim cekej = start.AddSeconds(cas)
+        Dim velikost As Integer = 10
+        Dim cykler As Integer = 1
+        Dim DolaTex As Boolean = True
+        While start < cekej
+            start = DateTime.Now
+            System.Threading.Thread.Sleep(100)
+            ' Every third 100 ms step (about 0.3 s) the font changes by one point between 10 and
+            ' 30 and the folder is checked. One full grow-and-shrink cycle is 40 steps, about 12
+            ' s.
+            If cykler > 2 Then
+                LSledovat.Font = New Drawing.Font("Microsoft Sans Serif", velikost, Drawing.FontStyle.Bold Or Drawing.FontStyle.Underline)
+                If DolaTex Then
+                    velikost = velikost + 1
+                Else
+                    velikost = velikost - 1
+                End If
+                If velikost = 30 Then DolaTex = False
+                SeeFile()
+                If newFile Then konec = True
+                If velikost = 10 Then DolaTex = True
+                cykler = 0
+            End If
+            cykler = cykler + 1
+            If konec Then start = cekej
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' Clearing newFile makes the closing handler restore the user's settings instead of starting
+    ''' an import.
+    ''' </summary>
+    Private Sub BKonec_Click(sender As Object, e As EventArgs) Handles BKonec.Click
+        konec = True
+        newFile = False
+
+    End Sub
+
+    Private Sub Naslouchat_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        newFile = False
+        With Hlavni
+            ' The user's checkbox state is saved only on a manual start. After an automatic import
+            ' the earlier saved values stay, so they can be restored later.
+            If Not .newFile Then
+                .saveAutomat = .ChBAutomat.Checked
+                .saveZarizeni = .ChBCheckZar.Checked
+
+            Else
+                Me.WindowState = FormWindowState.Minimized
+                Dim dlgNewFile As New Message("Byla přenesena data ...")
+                dlgNewFile.Show()
+
+            End If
+            konec = False
+            Hlavni.newFile = False
+            .WindowState = FormWindowState.Minimized
+            .Visible = False
+            Dim arguments(1) As String
+            Dim cesta As String = .LPathSReader.Text
+
+
+            If cesta.Substring(cesta.Length - 4, 4).ToLower <> "data" Then
+                cesta = cesta & "\data"
+            End If
+            arguments(0) = cesta
+            ' The Boolean is stored as "True"/"False" in the string array and converted back in
+            ' DoWork.
+            arguments(1) = .RBDropBox.Checked
+            BGW1.RunWorkerAsync(arguments)
+        End With
+    End Sub
+
+    Private Sub Naslouchat_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        konec = True
+
+        With Hlavni
+            .Visible = True
+            ' miniClose is set only when the worker closed the window. Together with a found file
+            ' this forces automatic mode without device selection and starts the import at once.
+            If miniClose And newFile Then
+                'reakce na automatickou akci
+                .ChBAutomat.Checked = True
+                .ChBCheckZar.Checked = False
+                'hned pusti nacitani dat
+                .BNacteniDat.PerformClick()
+            Else
+                'normální reakce
+                .ChBAutomat.Checked = .saveAutomat
+                .ChBCheckZar.Checked = .saveZarizeni
+                .WindowState = FormWindowState.Maximized
+                .newFile = False
+            End If
+
+        End With
+        miniClose = False
+    End Sub
+
+    Private miniClose As Boolean = False
+    Private WithEvents BGW1 As New System.ComponentModel.BackgroundWorker
+    Private path1 As String
+    Private dropBox As Boolean
+    Private Sub BGW1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BGW1.DoWork
+        path1 = e.Argument(0)
+        dropBox = e.Argument(1)
+        ' Each Wait lasts up to 100 s. The loop ends once konec is set, by a found file, the
+        ' button or closing the window.
+        While Not (konec)
+            Wait(100)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' Runs on the UI thread after polling stops. It hands the result to Hlavni before closing,
+    ''' because the closing handler reads it.
+    ''' </summary>
+    Private Sub BGW1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BGW1.RunWorkerCompleted
+        Hlavni.newFile = newFile
+        miniClose = True
+        Me.Close()
+    End Sub
+End Class
