@@ -20,7 +20,7 @@ Public Class DejPohyby
     ''' supplier name from adresy. When several entries share an Id, the last one wins. Items with
     ''' no match keep their values. The same list is changed and returned.
     ''' </summary>
-    Private Function doplnZKarty(ByVal pohyby As List(Of DataPohybu), ByVal zasoby As List(Of DataZasoby), ByVal adresy) As List(Of DataPohybu)
+    Private Function doplnZKarty(ByVal pohyby As List(Of DataPohybu), ByVal zasoby As List(Of DataZasoby), ByVal adresy As Object) As List(Of DataPohybu)
         Dim zkratka As String = "dejZasoby"
         Dim chybaName As String = System.IO.Directory.GetCurrentDirectory() & "\xml\response\" & zkratka & ".xml"
         Dim i, j As Integer
@@ -49,7 +49,7 @@ Public Class DejPohyby
     ''' Reads one response file per movement type. typPohybu is a ";"-separated list such as
     ''' "VYD;FAV", and pocPoh must not exceed its entry count.
     ''' </summary>
-    Private Function DejPolePohybu(ByVal xlname As String, typPohybu As String, ByVal pocPoh As Integer, ByVal zasoby As List(Of DataZasoby), ByVal sklad As String, ByVal adresy) As List(Of DataPohybu)
+    Private Function DejPolePohybu(ByVal xlname As String, typPohybu As String, ByVal pocPoh As Integer, ByVal zasoby As List(Of DataZasoby), ByVal sklad As String, ByVal adresy As Object) As List(Of DataPohybu)
         Dim navrat As New List(Of DataPohybu)
         Dim item As New DataPohybu
         Dim pole(item.Count, 0) As String

@@ -40,3 +40,9 @@ Public Class Konstanty
     Public Property tri_hvezdy As String = " *** "
 
 End Class
+Public Module KonstantySablon
+    ''' <summary>
+    ''' Separates the fields of a template line (see ObsluhaSablona.DejRetezSablona).
+    ''' </summary>
+    Public Const cDost As String = ";"
+End Module

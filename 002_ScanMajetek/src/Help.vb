@@ -1,9 +1,5 @@
 Public Class Help
-    ''' <summary>
-    ''' This is an ordinary method, not a constructor, because VB constructors are Sub New, so it
-    ''' runs only when called explicitly.
-    ''' </summary>
-    Public Sub Help()
+    Public Sub Spust()
         Dim obj = New System.Windows.Forms.ToolTip()
         ' The tooltips attach to the default instance of Hlavni, so a separately created Hlavni
         ' gets none.

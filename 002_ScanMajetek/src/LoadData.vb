@@ -92,7 +92,7 @@ Public Class LoadData
     ''' Runs only when both settings checks pass. It keeps the main form disabled until the transfer
     ''' and the load have finished.
     ''' </summary>
-    Sub d()
+    Sub NactiData()
         Dim ob As New ObsluhaNastaveni
         If ob.Kontr_nastaveni() And ob.Kontr_ostatni() Then
             Hlavni.Enabled = False
@@ -286,7 +286,7 @@ Public Class LoadData
         ' re-enabled by d afterwards, and the stored error message is not shown.
         If Hlavni.ChBAutomat.Checked Then
             Dim poslani As New SendData
-            poslani.f()
+            poslani.OdesliData()
         Else
             Hlavni.Enabled = True
             Hlavni.Activate()

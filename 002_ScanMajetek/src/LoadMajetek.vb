@@ -263,7 +263,7 @@ Public Class LoadMajetek
     ''' <summary>
     ''' When Kontr_nastaveni fails, nothing runs and no message is shown.
     ''' </summary>
-    Public Sub c(databazeFirmy As List(Of String))
+    Public Sub NactiMajetek(databazeFirmy As List(Of String))
         Dim bon As New ObsluhaNastaveni
         If bon.Kontr_nastaveni = True Then
             progress.ShowIn(ProgressBarStyle.Marquee, "Načtení majetku", "Načtení dat majetku a drobného majetku.", "", "")

@@ -498,7 +498,7 @@ Public Class SendData
     End Sub
 
 
-    Public Sub f()
+    Public Sub OdesliData()
         progress.ShowIn(ProgressBarStyle.Marquee, "Úprava majetku", "Úprava dat majetku dle načetných dat.", "", "")
 
         Dim gv As DataGridView

@@ -122,7 +122,7 @@ Public Class SendMajetek
     Hlavni.Activate()
   End Sub
 
-  Public Sub g()
+  Public Sub OdesliMajetek()
     Dim objNastaveni As New ObsluhaNastaveni
 
     ' And evaluates both checks. If either fails, the method returns before the main form is
