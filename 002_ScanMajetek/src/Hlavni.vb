@@ -65,8 +65,8 @@ Public Class Hlavni
             System.IO.Directory.CreateDirectory("xml")
         End If
         'Kontroluje zda existuje adresář xml\response, pokud ne tak ho vytvoří
-        If Not System.IO.Directory.Exists("xml\response") Then
-            System.IO.Directory.CreateDirectory("xml\response")
+        If Not System.IO.Directory.Exists(IO.Path.Combine("xml", "response")) Then
+            System.IO.Directory.CreateDirectory(IO.Path.Combine("xml", "response"))
         End If
         'Kontroluje zda existuje adresář data, pokud ne tak ho vytvoří
         If Not System.IO.Directory.Exists("data") Then
@@ -76,8 +76,8 @@ Public Class Hlavni
         If Not System.IO.Directory.Exists("import") Then
             System.IO.Directory.CreateDirectory("import")
         End If
-        If Not System.IO.Directory.Exists("import\archiv") Then
-            System.IO.Directory.CreateDirectory("import\archiv")
+        If Not System.IO.Directory.Exists(IO.Path.Combine("import", "archiv")) Then
+            System.IO.Directory.CreateDirectory(IO.Path.Combine("import", "archiv"))
         End If
         With GVData
             .RowHeadersWidth = 15

@@ -1,0 +1,77 @@
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs a test as the program runs: on one STA thread (the default form instances belong to the
+''' thread) in a fresh work folder, and answers the message boxes that the code shows.
+''' </summary>
+Public Class Ui
+    ''' <summary>Caption and text of each message box shown, in order.</summary>
+    Public Shared Zpravy As New List(Of String)
+    ''' <summary>Answers for the coming message boxes; OK (or the first button) when empty.</summary>
+    Public Shared Odpovedi As New Queue(Of DialogResult)
+    ''' <summary>Called with each other dialog (ShowDialog) that opens; it must close it.</summary>
+    Public Shared NaDialog As Action(Of Form)
+
+    Public Shared Function NovaSlozka() As String
+        Dim cesta = Path.Combine(Path.GetTempPath(), "scanmaj_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(cesta)
+        Return cesta
+    End Function
+
+    ''' <summary>Runs the action on a new STA thread in a new work folder; rethrows its failure.</summary>
+    Public Shared Sub Spust(akce As Action(Of String))
+        Dim slozka = NovaSlozka()
+        Dim chyba As Exception = Nothing
+        Zpravy.Clear()
+        Odpovedi.Clear()
+        NaDialog = Nothing
+        Dim vlakno As New Thread(Sub()
+                                     Dim hlidac As New Windows.Forms.Timer With {.Interval = 150}
+                                     AddHandler hlidac.Tick, AddressOf Hlidej
+                                     hlidac.Start()
+                                     Try
+                                         Directory.SetCurrentDirectory(slozka)
+                                         akce(slozka)
+                                     Catch ex As Exception
+                                         chyba = ex
+                                     Finally
+                                         hlidac.Stop()
+                                         For Each f In Application.OpenForms.Cast(Of Form).ToList()
+                                             f.Dispose()
+                                         Next
+                                     End Try
+                                 End Sub)
+        vlakno.SetApartmentState(ApartmentState.STA)
+        vlakno.Start()
+        If Not vlakno.Join(TimeSpan.FromSeconds(120)) Then Throw New TimeoutException("test thread hangs")
+        If chyba IsNot Nothing Then Throw New Exception(chyba.Message, chyba)
+    End Sub
+
+    ''' <summary>Lets the form's messages run for a while (e.g. for a BackgroundWorker to end).</summary>
+    Public Shared Sub Cekej(podminka As Func(Of Boolean), Optional sekund As Integer = 20)
+        Dim konec = Now.AddSeconds(sekund)
+        While Not podminka() AndAlso Now < konec
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        If Not podminka() Then Throw New TimeoutException("condition not met")
+    End Sub
+
+    Private Shared Sub Hlidej(sender As Object, e As EventArgs)
+        For Each f In Application.OpenForms.Cast(Of Form).ToList()
+            If Not f.Modal OrElse Not f.Visible Then Continue For
+            If f.GetType().Name = "MessageBoxForm" Then
+                Dim text = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                Zpravy.Add(f.Text & ": " & text)
+                Dim odpoved = If(Odpovedi.Count > 0, Odpovedi.Dequeue(), DialogResult.OK)
+                Dim tlacitka = f.Controls.OfType(Of Button)().ToList()
+                Dim tl = tlacitka.FirstOrDefault(Function(b) b.DialogResult = odpoved)
+                If tl IsNot Nothing Then tl.PerformClick() Else f.DialogResult = If(tlacitka.Count > 0, tlacitka(0).DialogResult, odpoved)
+            ElseIf NaDialog IsNot Nothing Then
+                NaDialog(f)
+            End If
+        Next
+    End Sub
+End Class
