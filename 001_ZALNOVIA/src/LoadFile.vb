@@ -191,21 +191,19 @@ Public Class LoadFile
                             ' dataT refers to this same table, so the loop sees the rows left
                             ' after the skipped rows and the header row were deleted.
                             For Each radekDat As DataRow In ds.Tables(posList - 1).Rows
-                                If porList >= od Then
-                                    Dim vsch As Boolean = False
-                                    For i = 0 To radekDat.ItemArray.Count - 1
-                                        If IsDBNull(radekDat(i)) Then
-                                            p(i, radek) = ""
-                                        Else
-                                            vsch = True
-                                            p(i, radek) = radekDat(i).ToString
-                                        End If
-                                    Next
-                                    ' Rows that are all DBNull are not counted, so the next row
-                                    ' overwrites their slot in p.
-                                    If vsch Then
-                                        radek += 1
+                                Dim vsch As Boolean = False
+                                For i = 0 To radekDat.ItemArray.Count - 1
+                                    If IsDBNull(radekDat(i)) Then
+                                        p(i, radek) = ""
+                                    Else
+                                        vsch = True
+                                        p(i, radek) = radekDat(i).ToString
                                     End If
+                                Next
+                                ' Rows that are all DBNull are not counted, so the next row
+                                ' overwrites their slot in p.
+                                If vsch Then
+                                    radek += 1
                                 End If
                                 porList += 1
                             Next
