@@ -27,6 +27,7 @@ Public Class NactiCleneniDPH
         Dim heslo As String = e.Argument(4)
         Dim mLicence As Boolean = e.Argument(5)
         Dim agenda As String = e.Argument(6)
+        Dim xlname As String = Me.xlname
 
         If mLicence Then
             xlname = ic & "_" & xlname
