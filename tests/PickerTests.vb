@@ -158,4 +158,49 @@ Public Class PickerTests
                      Next
                  End Sub)
     End Sub
+
+    ' Lines of data\pol_obj.txt: id obj.;číslo obj.;id položky;název;cena;množství;skladem.
+    Private Shared Sub ZapisPolozky()
+        Directory.CreateDirectory("data")
+        File.WriteAllLines(Path.Combine("data", "pol_obj.txt"), {"5;OBJ1;1;Šroub;10.5;2.5;10", "5;OBJ1;2;Matice;2;4;4", "5;OBJ1;3;Poznámka;;;Text",
+                           "6;OBJ2;4;Hřebík;1;3;1", "7;OBJ3;5;Kolo;1;1;2", "7;OBJ3;6;Osa;1;3;1", "8;OBJ4;7;Lak;1;5;1"})
+    End Sub
+
+    <Fact>
+    Public Sub ViewDetailObj_UkazePolozkyObjednavkyObarvene()
+        Ui.Spust(Sub(slozka)
+                     Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")
+                     ZapisPolozky()
+                     Dim okno As New ZALNOVIA.ViewDetailObj, zavreno = 0, pocet = "", barvy = ""
+                     AddHandler okno.CloseForm, Sub() zavreno += 1
+                     Ui.NaDialog = Sub(f)
+                                       If f IsNot okno OrElse pocet <> "" Then Return
+                                       pocet = okno.LObj.Text
+                                       barvy = String.Join(",", okno.LVObj.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(3).Text & ":" & i.BackColor.Name))
+                                       okno.BOk.PerformClick()
+                                   End Sub
+                     okno.ShowIn("5")
+                     Assert.Equal("3", pocet)
+                     Assert.Equal("Šroub:YellowGreen,Matice:YellowGreen,Poznámka:Khaki", barvy)
+                     Assert.Equal(1, zavreno)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DataGridViewColor_PiseStavObjednavky()
+        Ui.Spust(Sub(slozka)
+                     Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")
+                     ZapisPolozky()
+                     Dim okno As New Form, gv As New DataGridView
+                     okno.Controls.Add(gv)
+                     gv.Columns.Add("Id", "Id") : gv.Columns.Add("Fakt", "K fakturaci") : gv.Columns.Add("Vyr", "Vyřízeno")
+                     For Each r In {New String() {"5", "", "Ne"}, New String() {"6", "", ""}, New String() {"7", "", ""}, New String() {"8", "", "Ano"}, New String() {"9", "", ""}}
+                         gv.Rows.Add(r)
+                     Next
+                     okno.Show()
+                     Call New ZALNOVIA.LVColor().DataGridViewColor(gv, 0, 1, 2)
+                     Dim stav = gv.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(1).Value & ":" & r.DefaultCellStyle.BackColor.Name)
+                     Assert.Equal({"Ano:YellowGreen", "Ne:Salmon", "Část:Khaki", "Vyřízeno:White", ":0"}, stav)
+                 End Sub)
+    End Sub
 End Class

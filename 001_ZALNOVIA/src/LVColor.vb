@@ -1,13 +1,13 @@
 Public Class LVColor
 
     ''' <summary>
-    ''' Colours each row from the lines in Data\pol_obj.txt whose first field equals the row's idObj
+    ''' Colours each row from the lines in data\pol_obj.txt whose first field equals the row's idObj
     ''' cell, and writes the status into column kFakturaci.
     ''' </summary>
     Public Sub DataGridViewColor(ByRef gvData As DataGridView, ByVal idObj As Integer, ByVal kFakturaci As Integer, ByVal vyrizeno As Integer)
         ' Count - 2 leaves the last grid row untouched. The file is read again for every row.
         For r = 0 To gvData.Rows.Count - 2
-            Using reader As New System.IO.StreamReader("Data\pol_obj.txt")
+            Using reader As New System.IO.StreamReader(IO.Path.Combine("data", "pol_obj.txt"))
                 Dim count As Integer = 0
                 Dim p_plus As Boolean = False
                 Dim p_minus As Boolean = False
@@ -69,7 +69,7 @@ Public Class LVColor
     End Sub
 
     ''' <summary>
-    ''' Compares subitems 5 and 6. Empty text counts as 0, and equal amounts colour Salmon here.
+    ''' Compares subitems 5 and 6. Empty text counts as 0, and equal amounts colour YellowGreen, as in DataGridViewColor.
     ''' </summary>
     Public Sub LVColor2(ByRef lv As ListView)
         For i = 0 To lv.Items.Count - 1
@@ -86,10 +86,10 @@ Public Class LVColor
                 If lv.Items(i).SubItems(6).Text <> "" Then
                     po = CDbl(lv.Items(i).SubItems(6).Text.Replace(".", ","))
                 End If
-                If pr < po Then
+                If pr <= po Then
                     lv.Items(i).BackColor = Color.YellowGreen
                 End If
-                If pr >= po Then
+                If pr > po Then
                     lv.Items(i).BackColor = Color.Salmon
                 End If
             End If
