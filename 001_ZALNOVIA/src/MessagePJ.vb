@@ -40,7 +40,7 @@ Public Class MessagePJ
     End Sub
 
     Private Sub tm_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tm.Tick
-
+        tm.Stop()
         Me.Close()
     End Sub
 
