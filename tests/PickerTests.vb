@@ -181,7 +181,7 @@ Public Class PickerTests
                                    End Sub
                      okno.ShowIn("5")
                      Assert.Equal("3", pocet)
-                     Assert.Equal("Šroub:YellowGreen,Matice:YellowGreen,Poznámka:Khaki", barvy)
+                     Assert.Equal("Šroub:YellowGreen,Matice:Salmon,Poznámka:Khaki", barvy)
                      Assert.Equal(1, zavreno)
                  End Sub)
     End Sub

@@ -69,7 +69,7 @@ Public Class LVColor
     End Sub
 
     ''' <summary>
-    ''' Compares subitems 5 and 6. Empty text counts as 0, and equal amounts colour YellowGreen, as in DataGridViewColor.
+    ''' Compares subitems 5 and 6. Empty text counts as 0, and equal amounts colour Salmon here.
     ''' </summary>
     Public Sub LVColor2(ByRef lv As ListView)
         For i = 0 To lv.Items.Count - 1
@@ -86,10 +86,10 @@ Public Class LVColor
                 If lv.Items(i).SubItems(6).Text <> "" Then
                     po = CDbl(lv.Items(i).SubItems(6).Text.Replace(".", ","))
                 End If
-                If pr <= po Then
+                If pr < po Then
                     lv.Items(i).BackColor = Color.YellowGreen
                 End If
-                If pr > po Then
+                If pr >= po Then
                     lv.Items(i).BackColor = Color.Salmon
                 End If
             End If
