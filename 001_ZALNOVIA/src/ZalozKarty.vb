@@ -236,7 +236,7 @@ Public Class ZalozKarty
     Private Sub BGW1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BGW1.RunWorkerCompleted
         ' The progress window is open only when the worker ran, since EndDejZas shows it just
         ' before starting the worker.
-        Progress.Close()
+        Progress.Hide()
         RaiseEvent EndZalozKarty(chyba)
     End Sub
 
