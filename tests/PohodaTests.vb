@@ -16,39 +16,6 @@ Public Class PohodaTests
         "xmlns:pro=""http://www.stormware.cz/schema/version_2/prodejka.xsd"""
 
     ''' <summary>
-    ''' Ui.Spust with the caller's form shown. Mono's WindowsFormsSynchronizationContext posts to
-    ''' the first UI thread of the process only, so the form's own context is put in its place
-    ''' for the library's BackgroundWorkers to report back on this test's thread.
-    ''' </summary>
-    Private Shared Sub Spust(akce As Action(Of String))
-        Ui.Spust(Sub(slozka)
-                     WindowsFormsSynchronizationContext.AutoInstall = False
-                     Try
-                         Dim okno As New Form
-                         okno.Show()
-                         SynchronizationContext.SetSynchronizationContext(New Kontext With {.Okno = okno})
-                         akce(slozka)
-                     Finally
-                         WindowsFormsSynchronizationContext.AutoInstall = True
-                     End Try
-                 End Sub)
-    End Sub
-
-    Private Class Kontext
-        Inherits SynchronizationContext
-        Public Okno As Form
-        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
-            Okno.BeginInvoke(d, state)
-        End Sub
-        Public Overrides Sub Send(d As SendOrPostCallback, state As Object)
-            Okno.Invoke(d, state)
-        End Sub
-        Public Overrides Function CreateCopy() As SynchronizationContext
-            Return Me
-        End Function
-    End Class
-
-    ''' <summary>
     ''' Makes the work folders, and a Pohoda folder holding pohoda.exe and the database "firma" with
     ''' the agenda files given as name, items, name, items...
     ''' </summary>
@@ -83,7 +50,7 @@ Public Class PohodaTests
 
     <Fact>
     Public Sub DejZas_CardsOfTheStore_UnknownDatabaseGivesNote()
-        Spust(Sub(slozka)
+        Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("stock", Karta(1, "A1", "Šroub", "HL", 12) & Karta(2, "B2", "Matice", "VED", 5))
                      Dim zas As New DejZas, karty As List(Of DataZasoby) = Nothing, chyba As String = Nothing
                      AddHandler zas.EndDejZas, Sub(z, ch)
@@ -105,7 +72,7 @@ Public Class PohodaTests
 
     <Fact>
     Public Sub DejPohyby_FourKindsFilteredByStoreWithCardAndSupplier()
-        Spust(Sub(slozka)
+        Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("vydejka", Doklad("vyd", "vydejka", "HL", 1) & Doklad("vyd", "vydejka", "VED", 9),
                                       "invoice", Doklad("inv", "invoice", "HL", 2), "voucher", Doklad("vch", "voucher", "HL", 3),
                                       "prodejka", Doklad("pro", "prodejka", "HL", 4))
@@ -126,7 +93,7 @@ Public Class PohodaTests
 
     <Fact>
     Public Sub NactiAdrSkl_AddressesStoresAndStorageTree()
-        Spust(Sub(slozka)
+        Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("addressBook", "<lAdb:addressbook><adb:addressbookHeader><adb:id>7</adb:id><adb:identity><typ:address><typ:company>Dodavatel s.r.o.</typ:company>" &
                                       "<typ:name>Jan Novák</typ:name><typ:city>Brno</typ:city><typ:street>Hlavní 1</typ:street><typ:ico>12345678</typ:ico></typ:address></adb:identity></adb:addressbookHeader></lAdb:addressbook>",
                                       "store", "<lst:store><sto:id>1</sto:id><sto:name>HL</sto:name><sto:text>Hlavní sklad</sto:text></lst:store>",
@@ -146,7 +113,7 @@ Public Class PohodaTests
 
     <Fact>
     Public Sub NactiStrZak_CentresAndContracts()
-        Spust(Sub(slozka)
+        Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("centre", "<lst:itemCentre id=""1"" code=""S1"" name=""Výroba""/>",
                                       "contract", "<lCon:contract><con:contractDesc><con:id>5</con:id><con:number><typ:numberRequested>Z01</typ:numberRequested></con:number>" &
                                       "<con:text>Stavba haly</con:text></con:contractDesc></lCon:contract>")
@@ -164,7 +131,7 @@ Public Class PohodaTests
 
     <Fact>
     Public Sub NactiCleneniDPH_ItemsOfTheAgenda_WithAndWithoutMultiLicence()
-        Spust(Sub(slozka)
+        Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("classificationVAT", Ucet(1, "UD", "issuedInvoice") & Ucet(2, "PD", "receivedInvoice"))
                      Dim nacti As New NactiCleneniDPH, pole As Object = Nothing, ok As String = Nothing
                      AddHandler nacti.DejData, Sub(p, o)
@@ -185,7 +152,7 @@ Public Class PohodaTests
 
     <Fact>
     Public Sub NactiPredkontace_ItemsOfTheAgenda()
-        Spust(Sub(slozka)
+        Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("accountingDoubleEntry", Ucet(1, "1Fv", "issuedInvoice") & Ucet(2, "1Fp", "receivedInvoice") & Ucet(3, "2Fv", "issuedInvoice"))
                      Dim nacti As New NactiPredkontace, pole As Object = Nothing, ok As String = Nothing
                      AddHandler nacti.DejData, Sub(p, o)
@@ -201,7 +168,7 @@ Public Class PohodaTests
 
     <Fact>
     Public Sub ZalozKarty_CreatesOnlyMissingCards_RefusedCodeGivesNote()
-        Spust(Sub(slozka)
+        Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("stock", Karta(1, "A1", "Šroub", "HL", 12))
                      Dim zal As New ZalozKarty, chyba As String = Nothing
                      AddHandler zal.EndZalozKarty, Sub(ch) chyba = ch
@@ -222,7 +189,7 @@ Public Class PohodaTests
 
     <Fact>
     Public Sub ZalohaPohoda_CopiesTheDatabase()
-        Spust(Sub(slozka)
+        Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("stock", Karta(1, "A1", "Šroub", "HL", 12))
                      Dim zal As New ZalohaPohoda, ok As Boolean? = Nothing
                      AddHandler zal.DejVysl, Sub(v) ok = v

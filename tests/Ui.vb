@@ -31,6 +31,12 @@ Public Class Ui
                                      Dim hlidac As New Windows.Forms.Timer With {.Interval = 150}
                                      AddHandler hlidac.Tick, AddressOf Hlidej
                                      hlidac.Start()
+                                     ' Mono's WindowsFormsSynchronizationContext posts to the first UI
+                                     ' thread of the process only, so BackgroundWorkers report back to
+                                     ' this thread through a context of its own.
+                                     WindowsFormsSynchronizationContext.AutoInstall = False
+                                     Dim kotva As New Control
+                                     SynchronizationContext.SetSynchronizationContext(New Kontext With {.Kotva = kotva, .Handle = kotva.Handle})
                                      Try
                                          Directory.SetCurrentDirectory(slozka)
                                          akce(slozka)
@@ -58,6 +64,21 @@ Public Class Ui
         End While
         If Not podminka() Then Throw New TimeoutException("condition not met")
     End Sub
+
+    Private Class Kontext
+        Inherits SynchronizationContext
+        Public Kotva As Control
+        Public Handle As IntPtr
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            Kotva.BeginInvoke(d, state)
+        End Sub
+        Public Overrides Sub Send(d As SendOrPostCallback, state As Object)
+            Kotva.Invoke(d, state)
+        End Sub
+        Public Overrides Function CreateCopy() As SynchronizationContext
+            Return Me
+        End Function
+    End Class
 
     Private Shared Sub Hlidej(sender As Object, e As EventArgs)
         For Each f In Application.OpenForms.Cast(Of Form).ToList()
