@@ -115,7 +115,7 @@ Public Class LoadFile
                         Dim p(rRng.Columns.Count, rRng.Rows.Count) As String
                         vratList(3) = rRng.Columns.Count - 1
                         Dim radek As Integer = 0
-                        Dim poccol As Integer = rRng.Columns.Count
+                        Dim poccol As Integer = rRng.Columns.Count - 1
                         Try
                             For porList = 1 To rRng.Rows.Count
                                 ' od is the 1-based number of the first sheet row to read here,
