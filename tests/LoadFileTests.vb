@@ -10,38 +10,13 @@ Public Class LoadFileTests
 
         Public Sub Nacti(typ As Integer, soubor As String, list As String, odRow As Integer, oddel As String, kodovani As String, porList As Integer, hlavicka As String)
             Show()
-            Threading.SynchronizationContext.SetSynchronizationContext(New NaOkne(Me))
             lf = New LoadFile(soubor, Nothing)
             lf.NactiFile(typ, soubor, list, odRow, oddel, kodovani, porList, hlavicka)
-            Ui.Cekej(Function() Ok.HasValue OrElse Zavri())
+            Ui.Cekej(Function() Ok.HasValue)
         End Sub
-
-        ' LoadFile shows its message boxes on the worker thread. Ui's watcher records them but its
-        ' click does not end the worker's modal loop; they are closed on their own thread.
-        Private Shared Function Zavri() As Boolean
-            If Ui.Zpravy.Count > 0 Then
-                For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.InvokeRequired).ToList()
-                    f.Invoke(New MethodInvoker(AddressOf f.Close))
-                Next
-            End If
-            Return False
-        End Function
 
         Private Sub lf_DejData(p2d As Object, pocRow As Integer, pocCol As Integer, ok As Boolean, table As DataTable) Handles lf.DejData
             Data = p2d : Me.PocRow = pocRow : Me.PocCol = pocCol : Tabulka = table : Me.Ok = ok
-        End Sub
-    End Class
-
-    ' Mono's WindowsFormsSynchronizationContext posts to a control made on the first thread that
-    ' used it, so a later test thread never gets the worker's RunWorkerCompleted; post to the form.
-    Private Class NaOkne
-        Inherits Threading.SynchronizationContext
-        Private ReadOnly okno As Control
-        Sub New(okno As Control)
-            Me.okno = okno
-        End Sub
-        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
-            okno.BeginInvoke(d, state)
         End Sub
     End Class
 

@@ -80,16 +80,18 @@ Public Class Ui
         End Function
     End Class
 
+    Private Shared ReadOnly Zodpovezene As New HashSet(Of Form)
+
     Private Shared Sub Hlidej(sender As Object, e As EventArgs)
         For Each f In Application.OpenForms.Cast(Of Form).ToList()
-            If Not f.Modal OrElse Not f.Visible Then Continue For
+            If Not f.Modal OrElse Not f.Visible OrElse Zodpovezene.Contains(f) Then Continue For
             If f.GetType().Name = "MessageBoxForm" Then
+                Zodpovezene.Add(f)
                 Dim text = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
                 Zpravy.Add(f.Text & ": " & text)
                 Dim odpoved = If(Odpovedi.Count > 0, Odpovedi.Dequeue(), DialogResult.OK)
-                Dim tlacitka = f.Controls.OfType(Of Button)().ToList()
-                Dim tl = tlacitka.FirstOrDefault(Function(b) b.DialogResult = odpoved)
-                If tl IsNot Nothing Then tl.PerformClick() Else f.DialogResult = If(tlacitka.Count > 0, tlacitka(0).DialogResult, odpoved)
+                ' A box shown by a worker thread is answered on that thread.
+                f.BeginInvoke(New MethodInvoker(Sub() f.DialogResult = odpoved))
             ElseIf NaDialog IsNot Nothing Then
                 NaDialog(f)
             End If
