@@ -6,33 +6,6 @@ Public Class FirmyTests
         zpr.SaveNast({"C:\Pohoda", "127.0.0.1", "StwPh_12345678_2020", "", "Admin", "False", "False"})
     End Sub
 
-    ''' <summary>Caption and text of each message box shown in SeZpravami; answers (OK when empty).</summary>
-    Friend Shared Zpravy As New List(Of String), Odpovedi As New Queue(Of DialogResult)
-
-    ''' <summary>
-    ''' Mono's message box buttons carry no DialogResult, so Ui's watcher cannot answer them; while
-    ''' akce runs, each box is recorded once and its button named by the answer is clicked.
-    ''' </summary>
-    Friend Shared Sub SeZpravami(akce As Action)
-        Dim videne As New HashSet(Of Form)
-        Zpravy.Clear()
-        Dim odpovez As EventHandler = Sub()
-                                          For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Name = "MessageBoxForm" AndAlso x.Visible).ToList()
-                                              If Not videne.Add(f) Then Continue For
-                                              Zpravy.Add(f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
-                                              Dim odpoved = If(Odpovedi.Count > 0, Odpovedi.Dequeue(), DialogResult.OK).ToString()
-                                              f.Controls.OfType(Of Button)().OrderBy(Function(t) t.Text <> odpoved).First().PerformClick()
-                                          Next
-                                      End Sub
-        AddHandler Application.Idle, odpovez
-        Try
-            akce()
-        Finally
-            RemoveHandler Application.Idle, odpovez
-            Odpovedi.Clear()
-        End Try
-    End Sub
-
     ''' <summary>Opens the Firmy dialog from the main window and runs akce in it (once a form).</summary>
     Private Shared Sub VeFirmach(akce As Action(Of ZALNOVIA.CisFirmy))
         NastavMulti()
@@ -48,7 +21,7 @@ Public Class FirmyTests
                               f.Close()
                           End Try
                       End Sub
-        SeZpravami(Sub() okno.BFirmy.PerformClick())
+        okno.BFirmy.PerformClick()
         okno.Close()
     End Sub
 
@@ -81,7 +54,7 @@ Public Class FirmyTests
                      Assert.Equal(radky, File.ReadAllLines(Path.Combine(slozka, "data", "firmy.txt")))
                      Assert.Equal({"12345678;StwPh_12345678_2020", "87654321;StwPh_87654321_2020"},
                                   New ZALNOVIA.CisFirmyFunkce().Dej_pole_firem(True, "\data\firmy.txt"))
-                     Assert.Empty(Zpravy)
+                     Assert.Empty(Ui.Zpravy)
                  End Sub)
     End Sub
 
@@ -98,7 +71,7 @@ Public Class FirmyTests
                                    radky = Mrizka(d)
                                End Sub)
                      Assert.Equal({"12345678;Alfa;DB1"}, radky)
-                     Assert.Equal({"Chyba: Záznam s číslem 12345678 již existuje.", "Chyba: Nesprávná déka IČ. Opravte."}, Zpravy)
+                     Assert.Equal({"Chyba: Záznam s číslem 12345678 již existuje.", "Chyba: Nesprávná déka IČ. Opravte."}, Ui.Zpravy)
                  End Sub)
     End Sub
 
@@ -106,8 +79,8 @@ Public Class FirmyTests
     Public Sub Firmy_EditsPickedRow_DeletesOnYesOnly()
         Ui.Spust(Sub(slozka)
                      Dim poUprave, poNe, poAno As List(Of String)
-                     Odpovedi.Enqueue(DialogResult.No)
-                     Odpovedi.Enqueue(DialogResult.Yes)
+                     Ui.Odpovedi.Enqueue(DialogResult.No)
+                     Ui.Odpovedi.Enqueue(DialogResult.Yes)
                      VeFirmach(Sub(d)
                                    Uloz(d, "12345678", "Alfa", "DB1")
                                    Uloz(d, "87654321", "Beta", "DB2")
@@ -137,7 +110,7 @@ Public Class FirmyTests
                                    pocet = Mrizka(d).Count
                                End Sub)
                      Assert.Equal(0, pocet)
-                     Assert.Equal({"Chyba: Nezadali jste databázi - nelze zapsat!"}, Zpravy)
+                     Assert.Equal({"Chyba: Nezadali jste databázi - nelze zapsat!"}, Ui.Zpravy)
                      Assert.Equal("", File.ReadAllText(Path.Combine(slozka, "data", "firmy.txt")))
                  End Sub)
     End Sub
@@ -167,7 +140,7 @@ Public Class FirmyTests
                      okno.TBDBPath.Text = dropbox
                      okno.TBDBPath.Focus()
                      okno.BNacteniDat.Focus()
-                     SeZpravami(Sub() okno.BNacteniDat.PerformClick())
+                     okno.BNacteniDat.PerformClick()
                      Assert.Equal("IČ Firmy", okno.GVData.Columns(6).HeaderText)
                      Assert.Equal("12345678", okno.GVData.Rows(0).Cells(6).Value)
                      Assert.Equal("reader1", New ZALNOVIA.FileWork().DejIdentifikaci(CStr(okno.GVData.Rows(0).Cells(5).Value), "#"c))

@@ -12,7 +12,7 @@ Public Class NastaveniTests
         Ui.NaDialog = Sub(f)
                           If hotove.Add(f) Then f.BeginInvoke(New MethodInvoker(Sub() akce(f)))
                       End Sub
-        FirmyTests.SeZpravami(Sub() okno.BNastaveni.PerformClick())
+        okno.BNastaveni.PerformClick()
     End Sub
 
     Private Shared Function Ini(platnost As Date, neomezeno As Boolean) As String()
@@ -25,7 +25,7 @@ Public Class NastaveniTests
         Dim puvodni = KontrLicence.Ukonceni
         KontrLicence.Ukonceni = Sub() konce += 1
         Try
-            FirmyTests.SeZpravami(Sub() ScanMajetek.My.MyProject.Forms.Hlavni.Show())
+            ScanMajetek.My.MyProject.Forms.Hlavni.Show()
         Finally
             KontrLicence.Ukonceni = puvodni
             ScanMajetek.My.MyProject.Forms.Hlavni.Close()
@@ -55,7 +55,7 @@ Public Class NastaveniTests
                      Dim okno = ScanMajetek.My.MyProject.Forms.Hlavni
                      Assert.Equal({"12345678", "StwPh_12345678_2020", "Admin"}, {okno.IcZak, okno.Database, okno.NameUziv})
                      Assert.True(okno.MultiLicence AndAlso okno.PlatNeomezovat AndAlso okno.BFirmy.Visible)
-                     Assert.Empty(FirmyTests.Zpravy)
+                     Assert.Empty(Ui.Zpravy)
                  End Sub)
     End Sub
 
@@ -81,7 +81,7 @@ Public Class NastaveniTests
                                 End Sub)
                      Assert.False(poSpatnem)
                      Assert.True(poDobrem)
-                     Assert.Equal({"Chyba: Nesprávné heslo."}, FirmyTests.Zpravy)
+                     Assert.Equal({"Chyba: Nesprávné heslo."}, Ui.Zpravy)
                  End Sub)
     End Sub
 
@@ -116,7 +116,7 @@ Public Class NastaveniTests
                                     d.Close()
                                 End Sub)
                      Assert.True(zpet)
-                     Assert.Equal({"Chyba: Pro tohoto zákazníka není instalace určena"}, FirmyTests.Zpravy)
+                     Assert.Equal({"Chyba: Pro tohoto zákazníka není instalace určena"}, Ui.Zpravy)
                  End Sub)
     End Sub
 
@@ -136,7 +136,7 @@ Public Class NastaveniTests
                                         f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
                                     End If
                                 End Sub)
-                     Assert.Equal({"Chyba: Načtení licence neproběhlo:" & vbNewLine & "Licenční soubor klic.lic nelze ověřit."}, FirmyTests.Zpravy)
+                     Assert.Equal({"Chyba: Načtení licence neproběhlo:" & vbNewLine & "Licenční soubor klic.lic nelze ověřit."}, Ui.Zpravy)
                  End Sub)
     End Sub
 
@@ -146,7 +146,7 @@ Public Class NastaveniTests
                      Dim vcera = Date.Today.AddDays(-1)
                      Call New ZpracNast().SaveIni(Ini(vcera, False))
                      Assert.Equal(1, Start())
-                     Assert.Equal({"Licence: Platnost licence skončila " & vcera.ToShortDateString() & "." & vbNewLine & "Program bude ukončen."}, FirmyTests.Zpravy)
+                     Assert.Equal({"Licence: Platnost licence skončila " & vcera.ToShortDateString() & "." & vbNewLine & "Program bude ukončen."}, Ui.Zpravy)
                  End Sub)
     End Sub
 
@@ -157,7 +157,7 @@ Public Class NastaveniTests
                      Assert.Equal(0, Start())
                      Call New ZpracNast().SaveIni(Ini(Date.Today.AddDays(-1), True))
                      Assert.Equal(0, Start())
-                     Assert.Empty(FirmyTests.Zpravy)
+                     Assert.Empty(Ui.Zpravy)
                  End Sub)
     End Sub
 

@@ -31,6 +31,10 @@ Public Class Ui
                                      Dim hlidac As New Windows.Forms.Timer With {.Interval = 150}
                                      AddHandler hlidac.Tick, AddressOf Hlidej
                                      hlidac.Start()
+                                     ' Boxes shown while NaDialog runs (inside the timer's tick) are
+                                     ' answered when the nested loop goes idle.
+                                     Dim naNecinnost As EventHandler = Sub() Hlidej(Nothing, EventArgs.Empty)
+                                     AddHandler Application.Idle, naNecinnost
                                      ' Mono's WindowsFormsSynchronizationContext posts to the first UI
                                      ' thread of the process only, so BackgroundWorkers report back to
                                      ' this thread through a context of its own.
@@ -44,6 +48,7 @@ Public Class Ui
                                          chyba = ex
                                      Finally
                                          hlidac.Stop()
+                                         RemoveHandler Application.Idle, naNecinnost
                                          For Each f In Application.OpenForms.Cast(Of Form).ToList()
                                              f.Dispose()
                                          Next
@@ -83,6 +88,7 @@ Public Class Ui
     Private Shared ReadOnly Zodpovezene As New HashSet(Of Form)
 
     Private Shared Sub Hlidej(sender As Object, e As EventArgs)
+        Zodpovezene.RemoveWhere(Function(f) Not f.Visible)
         For Each f In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Modal OrElse Not f.Visible OrElse Zodpovezene.Contains(f) Then Continue For
             If f.GetType().Name = "MessageBoxForm" Then
@@ -92,7 +98,7 @@ Public Class Ui
                 Dim odpoved = If(Odpovedi.Count > 0, Odpovedi.Dequeue(), DialogResult.OK)
                 ' A box shown by a worker thread is answered on that thread.
                 f.BeginInvoke(New MethodInvoker(Sub() f.DialogResult = odpoved))
-            ElseIf NaDialog IsNot Nothing Then
+            ElseIf NaDialog IsNot Nothing AndAlso sender IsNot Nothing Then
                 NaDialog(f)
             End If
         Next
