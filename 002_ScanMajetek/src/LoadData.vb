@@ -21,7 +21,7 @@ Public Class LoadData
 
         For i = 0 To System.IO.Directory.GetFiles(path).Count - 1
             jmSos = System.IO.Directory.GetFiles(path).GetValue(i)
-            jmSos = jmSos.Substring(jmSos.LastIndexOf("\") + 1)
+            jmSos = IO.Path.GetFileName(jmSos)
             If jmSos.Contains(subStr) Then seznam.Add(jmSos)
         Next
         Return seznam
@@ -50,13 +50,13 @@ Public Class LoadData
         Dim prenos As Boolean = False
         Dim predavat As Boolean = False
         Dim jmSos As String = Directory.GetFiles(folderOdkud).GetValue(poradi)
-        jmSos = jmSos.Substring(jmSos.LastIndexOf("\") + 1)
+        jmSos = IO.Path.GetFileName(jmSos)
         If selFile = jmSos Or selFile = "vse" Then predavat = True
         If jmSos.Contains(".dat") And predavat Then
             Dim cesta As String = Directory.GetFiles(folderOdkud).GetValue(poradi)
-            ' The substring keeps the leading backslash, so folderKam must not end in "\":
-            ' "C:\app\import" + "\a.dat".
-            Dim cestaKam As String = folderKam & cesta.Substring(cesta.LastIndexOf("\"))
+            ' A backslash is put between, so folderKam must not end in "\":
+            ' "C:\app\import" + "\" + "a.dat".
+            Dim cestaKam As String = folderKam & "\" & IO.Path.GetFileName(cesta)
             ' File.Move throws if the target exists, so an older copy in import is replaced.
             If File.Exists(cestaKam) Then File.Delete(cestaKam)
             File.Move(cesta, cestaKam)
@@ -271,11 +271,11 @@ Public Class LoadData
                     ' Timestamp as year, then two-digit month, day, hour, minute and second. With
                     ' a four-digit year it has 14 characters and sorts in time order.
                     Dim datum As String = Date.Now.Year & Date.Now.Month.ToString("D2") & Date.Now.Day.ToString("D2") & Date.Now.Hour.ToString("D2") & Date.Now.Minute.ToString("D2") & Date.Now.Second.ToString("D2")
-                    Dim cestaAdr As String = cestaStare.Substring(0, cestaStare.LastIndexOf("\") + 1)
-                    Dim jmenoDat As String = cestaStare.Substring(cestaStare.LastIndexOf("\") + 1, cestaStare.Length - cestaStare.LastIndexOf("\") - 1)
+                    Dim cestaAdr As String = IO.Path.GetDirectoryName(cestaStare) & "\"
+                    Dim jmenoDat As String = IO.Path.GetFileName(cestaStare)
                     ' The archive name is import\archiv\<timestamp>_<original name>. An exception
                     ' from the move, for example when archiv is missing, reaches the handler in d.
-                    cestaNew = cestaNew.Substring(0, cestaNew.LastIndexOf("\") + 1) & datum & "_" & jmenoDat
+                    cestaNew = IO.Path.GetDirectoryName(cestaNew) & "\" & datum & "_" & jmenoDat
                     File.Move(cestaStare, cestaNew)
                 End If
 

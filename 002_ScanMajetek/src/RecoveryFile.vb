@@ -20,7 +20,7 @@ Public Class RecoveryFile
         If Not Hlavni.selFile = "" Then
             For i = 0 To Directory.GetFiles(foldArch).Count - 1
                 Dim actuFile = CStr(Directory.GetFiles(foldArch).GetValue(i))
-                actuFile = actuFile.Substring(actuFile.LastIndexOf("\") + 1)
+                actuFile = IO.Path.GetFileName(actuFile)
                 Dim selectFile = Hlavni.selFile
                 If actuFile = Hlavni.selFile Then
                     Dim destFile = Hlavni.selFile
