@@ -31,6 +31,12 @@ Public Class Ui
                                      Dim hlidac As New Windows.Forms.Timer With {.Interval = 150}
                                      AddHandler hlidac.Tick, AddressOf Hlidej
                                      hlidac.Start()
+                                     ' Mono's WindowsFormsSynchronizationContext posts to the first UI
+                                     ' thread of the process only, so BackgroundWorkers report back to
+                                     ' this thread through a context of its own.
+                                     WindowsFormsSynchronizationContext.AutoInstall = False
+                                     Dim kotva As New Control
+                                     SynchronizationContext.SetSynchronizationContext(New Kontext With {.Kotva = kotva, .Handle = kotva.Handle})
                                      Try
                                          Directory.SetCurrentDirectory(slozka)
                                          akce(slozka)
@@ -59,16 +65,33 @@ Public Class Ui
         If Not podminka() Then Throw New TimeoutException("condition not met")
     End Sub
 
+    Private Class Kontext
+        Inherits SynchronizationContext
+        Public Kotva As Control
+        Public Handle As IntPtr
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            Kotva.BeginInvoke(d, state)
+        End Sub
+        Public Overrides Sub Send(d As SendOrPostCallback, state As Object)
+            Kotva.Invoke(d, state)
+        End Sub
+        Public Overrides Function CreateCopy() As SynchronizationContext
+            Return Me
+        End Function
+    End Class
+
+    Private Shared ReadOnly Zodpovezene As New HashSet(Of Form)
+
     Private Shared Sub Hlidej(sender As Object, e As EventArgs)
         For Each f In Application.OpenForms.Cast(Of Form).ToList()
-            If Not f.Modal OrElse Not f.Visible Then Continue For
+            If Not f.Modal OrElse Not f.Visible OrElse Zodpovezene.Contains(f) Then Continue For
             If f.GetType().Name = "MessageBoxForm" Then
+                Zodpovezene.Add(f)
                 Dim text = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
                 Zpravy.Add(f.Text & ": " & text)
                 Dim odpoved = If(Odpovedi.Count > 0, Odpovedi.Dequeue(), DialogResult.OK)
-                Dim tlacitka = f.Controls.OfType(Of Button)().ToList()
-                Dim tl = tlacitka.FirstOrDefault(Function(b) b.DialogResult = odpoved)
-                If tl IsNot Nothing Then tl.PerformClick() Else f.DialogResult = If(tlacitka.Count > 0, tlacitka(0).DialogResult, odpoved)
+                ' A box shown by a worker thread is answered on that thread.
+                f.BeginInvoke(New MethodInvoker(Sub() f.DialogResult = odpoved))
             ElseIf NaDialog IsNot Nothing Then
                 NaDialog(f)
             End If

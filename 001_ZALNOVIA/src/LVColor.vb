@@ -1,13 +1,13 @@
 Public Class LVColor
 
     ''' <summary>
-    ''' Colours each row from the lines in Data\pol_obj.txt whose first field equals the row's idObj
+    ''' Colours each row from the lines in data\pol_obj.txt whose first field equals the row's idObj
     ''' cell, and writes the status into column kFakturaci.
     ''' </summary>
     Public Sub DataGridViewColor(ByRef gvData As DataGridView, ByVal idObj As Integer, ByVal kFakturaci As Integer, ByVal vyrizeno As Integer)
         ' Count - 2 leaves the last grid row untouched. The file is read again for every row.
         For r = 0 To gvData.Rows.Count - 2
-            Using reader As New System.IO.StreamReader("Data\pol_obj.txt")
+            Using reader As New System.IO.StreamReader(IO.Path.Combine("data", "pol_obj.txt"))
                 Dim count As Integer = 0
                 Dim p_plus As Boolean = False
                 Dim p_minus As Boolean = False
