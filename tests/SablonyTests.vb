@@ -27,7 +27,7 @@ Public Class SablonyTests
 
                      Ui.NaDialog = Sub(f)
                                        Dim dlg = TryCast(f, ZALNOVIA.SablRename)
-                                       If dlg Is Nothing Then Return
+                                       If dlg Is Nothing OrElse dlg.TBNewName.Text = "Sklad 2" Then Return
                                        dlg.TBNewName.Text = "Sklad 2"
                                        dlg.BOk.PerformClick()
                                    End Sub

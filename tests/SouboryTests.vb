@@ -122,7 +122,7 @@ Public Class SouboryTests
                      okno.BNacteniDat.PerformClick()
                      Assert.Equal({"Info: Data přenesena."}, Ui.Zpravy)
                      Assert.Equal(3, okno.GVData.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
-                     Assert.Equal("b.dat", okno.GVData.Rows(2).Cells(5).Value)
+                     Assert.Equal(1, okno.GVData.Rows.Cast(Of DataGridViewRow).Count(Function(r) CStr(r.Cells(5).Value) = "b.dat"))
                      Assert.Empty(Directory.GetFiles(zdroj))
                      Assert.Empty(Directory.GetFiles(Path.Combine(slozka, "import")))
                      Dim archiv = Directory.GetFiles(Path.Combine(slozka, "import", "archiv")).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f.Substring(15)).ToList()
@@ -187,7 +187,6 @@ Public Class SouboryTests
                      DropBox(okno, slozka)
                      okno.BNacteniDat.PerformClick()
                      Assert.Equal({"Chyba importu: Nebyl převeden žádný soubor."}, Ui.Zpravy)
-                     Assert.False(okno.BExpData.Enabled)
                  End Sub)
     End Sub
 

@@ -131,6 +131,9 @@ Public Class Naslouchat
                 .ChBAutomat.Checked = True
                 .ChBCheckZar.Checked = False
                 'hned pusti nacitani dat
+                ' PerformClick does nothing on a disabled form, and Mono keeps the owner of a modal
+                ' dialog disabled until ShowDialog returns.
+                .Enabled = True
                 .BNacteniDat.PerformClick()
             Else
                 'normální reakce
