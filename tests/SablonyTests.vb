@@ -29,7 +29,8 @@ Public Class SablonyTests
                                        Dim dlg = TryCast(f, ZALNOVIA.SablRename)
                                        If dlg Is Nothing OrElse dlg.TBNewName.Text = "Sklad 2" Then Return
                                        dlg.TBNewName.Text = "Sklad 2"
-                                       dlg.BOk.PerformClick()
+                                       ' Clicked after this tick, so the dialog's message box gets answered.
+                                       dlg.BeginInvoke(New MethodInvoker(AddressOf dlg.BOk.PerformClick))
                                    End Sub
                      okno.BRenameSabl.PerformClick()
                      Assert.Equal("zarizeni;Sklad 2;D:\Dropbox\Apps\SMajetek;;False;True;D:\Dropbox", Soubor(slozka)(0))
