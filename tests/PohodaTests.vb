@@ -1,4 +1,3 @@
-Imports System.Threading
 Imports System.Xml.Linq
 Imports ZALNOVIA
 

@@ -40,7 +40,8 @@ Public Class Ui
                                      ' this thread through a context of its own.
                                      WindowsFormsSynchronizationContext.AutoInstall = False
                                      Dim kotva As New Control
-                                     SynchronizationContext.SetSynchronizationContext(New Kontext With {.Kotva = kotva, .Handle = kotva.Handle})
+                                     Dim h = kotva.Handle ' BeginInvoke needs the control's handle made on this thread
+                                     SynchronizationContext.SetSynchronizationContext(New Kontext With {.Kotva = kotva})
                                      Try
                                          Directory.SetCurrentDirectory(slozka)
                                          akce(slozka)
@@ -73,7 +74,6 @@ Public Class Ui
     Private Class Kontext
         Inherits SynchronizationContext
         Public Kotva As Control
-        Public Handle As IntPtr
         Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
             Kotva.BeginInvoke(d, state)
         End Sub
