@@ -11,4 +11,4 @@ mono "$ROOT/stubs/SqlServer/bin/Debug/net48/SqlServerStub.exe" "$PORT" "$WORK/sq
 SQLPID=$!
 trap 'kill $SQLPID 2>/dev/null' EXIT
 cd "$WORK"
-MONO_IOMAP=all mono "$ROOT/002_ScanMajetek/src/bin/Debug/net48/ScanMajetek.exe"
+LANG=cs_CZ.UTF-8 MONO_IOMAP=all mono "$ROOT/002_ScanMajetek/src/bin/Debug/net48/ScanMajetek.exe"

@@ -187,6 +187,25 @@ Public Class PickerTests
     End Sub
 
     <Fact>
+    Public Sub ViewDetailObj_PsaniDoHledaniZnaciShody()
+        Ui.Spust(Sub(slozka)
+                     ZapisPolozky()
+                     Dim okno As New ZALNOVIA.ViewDetailObj, znacene As New List(Of Integer)
+                     Ui.NaDialog = Sub(f)
+                                       If f IsNot okno OrElse znacene.Count > 0 Then Return
+                                       For Each hledej In {"obj1", "obj2"}
+                                           okno.TBHledej.Text = hledej
+                                           Vyvolej(okno.TBHledej, "OnKeyUp", New KeyEventArgs(Keys.D1))
+                                           znacene.Add(okno.LVObj.Items.Cast(Of ListViewItem).Count(Function(i) i.BackColor = Color.Blue))
+                                       Next
+                                       okno.BOk.PerformClick()
+                                   End Sub
+                     okno.ShowIn("5")
+                     Assert.Equal({3, 0}, znacene)
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DataGridViewColor_PiseStavObjednavky()
         Ui.Spust(Sub(slozka)
                      Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")

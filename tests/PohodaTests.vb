@@ -70,6 +70,24 @@ Public Class PohodaTests
     End Sub
 
     <Fact>
+    Public Sub DejZas_ArrayOfCodes_OneStringIsOneCode()
+        Ui.Spust(Sub(slozka)
+                     Dim poh = Pohoda("stock", Karta(1, "A1", "Šroub", "HL", 12) & Karta(2, "B2", "Matice", "HL", 5) & Karta(3, "C3", "Kolo", "HL", 1))
+                     Dim zas As New DejZas, karty As List(Of DataZasoby) = Nothing
+                     AddHandler zas.EndDejZas, Sub(z, ch) karty = z
+                     Dim kody = Function(pole As Object)
+                                    karty = Nothing
+                                    zas.dejZasoby(poh, "12345678", "firma", "admin", "", "", pole, Nothing)
+                                    Ui.Cekej(Function() karty IsNot Nothing)
+                                    Return karty.Select(Function(k) k.Kod).ToArray()
+                                End Function
+                     Assert.Equal({"A1", "C3"}, kody({"A1", "C3"}))
+                     Assert.Equal({"B2"}, kody(New List(Of String) From {"B2"}))
+                     Assert.Equal({"A1"}, kody("A1"))
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DejPohyby_FourKindsFilteredByStoreWithCardAndSupplier()
         Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("vydejka", Doklad("vyd", "vydejka", "HL", 1) & Doklad("vyd", "vydejka", "VED", 9),
@@ -187,15 +205,30 @@ Public Class PohodaTests
     End Sub
 
     <Fact>
-    Public Sub ZalohaPohoda_CopiesTheDatabase()
+    Public Sub ZalohaPohoda_CopiesTheDatabase_WhileProcessesComeAndGo()
         Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("stock", Karta(1, "A1", "Šroub", "HL", 12))
                      Dim zal As New ZalohaPohoda, ok As Boolean? = Nothing
                      AddHandler zal.DejVysl, Sub(v) ok = v
-                     zal.Zaloha(poh, "firma", "", "", "", False, True)
-                     Ui.Cekej(Function() ok.HasValue)
-                     Assert.True(ok.Value)
-                     Dim zaloha = Directory.GetDirectories(Path.Combine(poh, "Data"), "firma_zaloha_*").Single()
+                     ' Short processes keep ending while the running-program check reads the list.
+                     Dim konec = False
+                     Dim spoustec As New Threading.Thread(Sub()
+                                                              While Not konec
+                                                                  Process.Start(New ProcessStartInfo("sleep", "0.01") With {.UseShellExecute = False}).WaitForExit()
+                                                              End While
+                                                          End Sub)
+                     spoustec.Start()
+                     Try
+                         For i = 1 To 5
+                             ok = Nothing
+                             zal.Zaloha(poh, "firma", "", "", "", False, True)
+                             Ui.Cekej(Function() ok.HasValue)
+                             Assert.True(ok.Value)
+                         Next
+                     Finally
+                         konec = True
+                     End Try
+                     Dim zaloha = Directory.GetDirectories(Path.Combine(poh, "Data"), "firma_zaloha_*").First()
                      Assert.True(File.Exists(Path.Combine(zaloha, "stock.xml")))
                  End Sub)
     End Sub

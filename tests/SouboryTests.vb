@@ -46,6 +46,16 @@ Public Class SouboryTests
         Return Path.Combine(db, "Apps", "SMajetek", "data")
     End Function
 
+    ''' <summary>Chooses the device &lt;slozka&gt;/zarizeni/SMajetek (a folder here) and gives it.</summary>
+    Private Shared Function Zarizeni(okno As ScanMajetek.Hlavni, slozka As String) As String
+        Dim zar = Path.Combine(slozka, "zarizeni", "SMajetek")
+        Directory.CreateDirectory(zar)
+        okno.RBZar.Checked = True
+        Ui.NaDialog = Vyber(zar)
+        okno.BPathSReader.PerformClick()
+        Return zar
+    End Function
+
     Private Shared Function Hlaseni(text As String) As Boolean
         Return Ui.Zpravy.ToList().Any(Function(z) z.Contains(text))
     End Function
@@ -97,6 +107,21 @@ Public Class SouboryTests
                      Assert.True(File.Exists(Path.Combine(cil, "dm.csv")))
                      Assert.True(Directory.Exists(Path.Combine(Path.GetDirectoryName(cil), "archiv")))
                      Assert.True(okno.Enabled)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub OdeslaniMajetku_DoZarizeni()
+        Ui.Spust(Sub(slozka)
+                     Dim okno = Otevri(slozka)
+                     Dim zar = Zarizeni(okno, slozka)
+                     File.WriteAllText(Path.Combine(slozka, "data", "dm.csv"), "1;a")
+                     File.WriteAllText(Path.Combine(slozka, "data", "dhm.csv"), "2;b")
+                     okno.BZasDoCtecky.PerformClick()
+                     Ui.Cekej(Function() Hlaseni("Dokončeno."))
+                     Assert.Equal({"Info: Dokončeno."}, Ui.Zpravy)
+                     Assert.Equal("2;b", File.ReadAllText(Path.Combine(zar, "data", "dhm.csv")))
+                     Assert.Equal("1;a", File.ReadAllText(Path.Combine(zar, "data", "dm.csv")))
                  End Sub)
     End Sub
 
@@ -229,6 +254,20 @@ Public Class SouboryTests
                      Assert.True(File.Exists(Path.Combine(slozka, "import", "a.dat")))
                      Ui.Cekej(Function() Hlaseni("Nenalezen soubor s daty"))
                      Assert.True(okno.Visible)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Naslouchat_ZarizeniNovySouborSpustiImport()
+        Ui.Spust(Sub(slozka)
+                     Dim okno = Otevri(slozka)
+                     Dim zdroj = Path.Combine(Zarizeni(okno, slozka), "data")
+                     Directory.CreateDirectory(zdroj)
+                     Ui.NaDialog = Sub(f) If Not File.Exists(Path.Combine(zdroj, "a.dat")) Then File.WriteAllLines(Path.Combine(zdroj, "a.dat"), {"1;IM;100;2;Stůl"})
+                     okno.BNaslouchat.PerformClick()
+                     Assert.True(File.Exists(Path.Combine(slozka, "import", "a.dat")))
+                     Ui.Cekej(Function() Hlaseni("Nenalezen soubor s daty"))
+                     Assert.DoesNotContain(Ui.Zpravy, Function(z) z.Contains("Nahlášena chyba"))
                  End Sub)
     End Sub
 

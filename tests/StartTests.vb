@@ -12,4 +12,15 @@ Public Class StartTests
                      okno.Close()
                  End Sub)
     End Sub
+
+    <Fact>
+    Public Sub BezNastaveni_TlacitkoHlasiChybejiciParametry()
+        Ui.Spust(Sub(slozka)
+                     Dim okno = ScanMajetek.My.MyProject.Forms.Hlavni
+                     okno.Show()
+                     okno.BZasPoh.PerformClick()
+                     Assert.StartsWith("Chyba: Nenastaveny tyto parametry:", Ui.Zpravy.Single())
+                     Assert.True(okno.Visible)
+                 End Sub)
+    End Sub
 End Class

@@ -20,7 +20,7 @@ Public Class CisFirmy
             .Rows.Clear()
             .Columns.Clear()
             .RowHeadersWidth = 15
-            .RowTemplate.Height = 18
+            .RowTemplate.Height = 20
             .CellBorderStyle = DataGridViewCellBorderStyle.SunkenHorizontal
             .ColumnHeadersHeight = 20
             .MultiSelect = False
@@ -28,6 +28,7 @@ Public Class CisFirmy
             .BackgroundColor = Color.White
             .GridColor = Color.Black
             .ReadOnly = True
+            .AllowUserToAddRows = False
             .Columns.Add("cisFir", "Číslo firmy")
             .Columns(0).Width = 100
             .Columns.Add("nazFir", "Název firmy")

@@ -172,8 +172,8 @@ Public Class DejZas
         Dim nameUziv As String = e.Argument(3)
         Dim passUziv As String = e.Argument(4)
         Dim sklad As String = e.Argument(5)
-        Dim kod As String = e.Argument(6)
-        Dim ean As String = e.Argument(7)
+        Dim kod As String() = DejPole(e.Argument(6))
+        Dim ean As String() = DejPole(e.Argument(7))
 
         Dim xlName = "dejZasoby"
         Dim xlVbn = False
@@ -207,7 +207,7 @@ Public Class DejZas
             writer.WriteAttributeString("stockVersion", "2.0")
 
 
-            If Not kod = "" Then
+            If kod.Length > 0 Then
                 'podle kódu
                 For i = 0 To kod.Length - 1
                     writer.WriteStartElement("lStk", "requestStock", Nothing)
@@ -225,7 +225,7 @@ Public Class DejZas
                     writer.WriteEndElement()
                     writer.WriteEndElement()
                 Next
-            ElseIf Not ean = "" Then
+            ElseIf ean.Length > 0 Then
                 'podle eanu
                 For i = 0 To ean.Length - 1
                     writer.WriteStartElement("lStk", "requestStock", Nothing)
@@ -274,6 +274,12 @@ Public Class DejZas
     End Sub
 
 
+    ''' <summary>The codes (or EANs) as an array: one string is one item, "" gives none.</summary>
+    Private Shared Function DejPole(ByVal pole As Object) As String()
+        If TypeOf pole Is String Then Return If(pole = "", New String() {}, New String() {pole})
+        Return (From p In CType(pole, IEnumerable) Select CStr(p)).ToArray
+    End Function
+
     Private Sub BGW1_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BGW1.RunWorkerCompleted
         '--------------------------------
         'konec druh vlákna
@@ -293,7 +299,7 @@ Public Class DejZas
             'progressbar
             Progress.ShowIn(ProgressBarStyle.Marquee, "Načítám zásoby", "Načítám seznam zásob ze software Pohoda.", "", "")
             'background progress
-            Dim poleArg(7) As String
+            Dim poleArg(7) As Object
             poleArg(0) = pathPohoda 'cesta pohody
             poleArg(1) = icZak 'ičo zákazníka
             poleArg(2) = database 'název databaze

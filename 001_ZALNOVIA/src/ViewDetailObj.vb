@@ -40,6 +40,9 @@ Public Class ViewDetailObj
         End If
         TBHledej.Select()
     End Sub
+    Private Sub TBHledej_KeyUp(sender As Object, e As KeyEventArgs) Handles TBHledej.KeyUp
+        Hledej()
+    End Sub
     
     Private Sub ViewDetailObj_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim lvi As New ListViewItem

@@ -38,9 +38,13 @@ Public Class ZalohaPohoda
 
         Dim pohodaJe As Boolean = False
         For i As Integer = 0 To ProcessList.Length - 1
-            If ProcessList(i).ProcessName.ToLower = "pohoda" Then
-                pohodaJe = True
-            End If
+            Try
+                If ProcessList(i).ProcessName.ToLower = "pohoda" Then
+                    pohodaJe = True
+                End If
+            Catch ex As InvalidOperationException
+                ' The process ended after the list was taken.
+            End Try
         Next
         ' Exit Function returns the default False here, so a running program blocks the backup
         ' even when no database is given.

@@ -169,7 +169,7 @@ Partial Class Hlavni
         Me.LPathSReader.AutoSize = True
         Me.LPathSReader.ForeColor = System.Drawing.Color.Gold
         Me.LPathSReader.Location = New System.Drawing.Point(7, 74)
-        Me.LPathSReader.MaximumSize = New System.Drawing.Size(540, 13)
+        Me.LPathSReader.MaximumSize = New System.Drawing.Size(540, 14)
         Me.LPathSReader.Name = "LPathSReader"
         Me.LPathSReader.Size = New System.Drawing.Size(77, 13)
         Me.LPathSReader.TabIndex = 25
@@ -189,7 +189,7 @@ Partial Class Hlavni
         Me.LPathSreaderNice.AutoSize = True
         Me.LPathSreaderNice.ForeColor = System.Drawing.Color.GreenYellow
         Me.LPathSreaderNice.Location = New System.Drawing.Point(7, 58)
-        Me.LPathSreaderNice.MaximumSize = New System.Drawing.Size(540, 13)
+        Me.LPathSreaderNice.MaximumSize = New System.Drawing.Size(540, 14)
         Me.LPathSreaderNice.Name = "LPathSreaderNice"
         Me.LPathSreaderNice.Size = New System.Drawing.Size(94, 13)
         Me.LPathSreaderNice.TabIndex = 24

@@ -81,7 +81,7 @@ Public Class Hlavni
         End If
         With GVData
             .RowHeadersWidth = 15
-            .RowTemplate.Height = 18
+            .RowTemplate.Height = 20
             .CellBorderStyle = DataGridViewCellBorderStyle.SunkenHorizontal
             .ColumnHeadersHeight = 20
             .MultiSelect = False
@@ -90,6 +90,7 @@ Public Class Hlavni
             .GridColor = Color.Black
 
             .ReadOnly = True
+            .AllowUserToAddRows = False
             ' Columns are later addressed by index, so the order they are added in fixes indexes 0
             ' to 5.
             .Columns.Add("c_rad", "Č.řádku")

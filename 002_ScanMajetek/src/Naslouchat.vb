@@ -22,10 +22,8 @@ Public Class Naslouchat
                         End If
                     Next
                 Else
-                    Dim shellType = Type.GetTypeFromProgID("Shell.Application")
-                    Dim shell = Activator.CreateInstance(shellType)
-                    Dim sdilfolder As Shell32.Folder = shellType.InvokeMember("NameSpace", System.Reflection.BindingFlags.InvokeMethod, Nothing, shell, New Object() {path1})
-                    Runtime.InteropServices.Marshal.ReleaseComObject(shell)
+                    Dim shell As New Shell32.Shell()
+                    Dim sdilfolder As Shell32.Folder = shell.NameSpace(path1)
                     Dim pocetPolozek = sdilfolder.Items.Count - 1
                     For Each item As FolderItem In sdilfolder.Items()
                         Dim soubor As String = item.Name

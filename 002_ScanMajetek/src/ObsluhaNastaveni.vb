@@ -113,7 +113,7 @@ Public Class ObsluhaNastaveni
 
             ' SQL Server checks apply only to a non-empty database name without ".mdb".
             ' Credentials are required only when NotMicrosoftPass is set.
-            If Not .Database.Contains(".mdb") And Not .Database = "" Then
+            If Not .Database = "" AndAlso Not .Database.Contains(".mdb") Then
                 If .ServerName = "" Then text = Dopln_text(text, "Jméno SQL Serveru")
                 If .NotMicrosoftPass And .NameAdmin = "" Then text = Dopln_text(text, "Přihlašovací jméno uživatele do datáze SQL")
                 If .NotMicrosoftPass And .PassAdmin = "" Then text = Dopln_text(text, "Přihlašovací heslo uživatele do datáze SQL")

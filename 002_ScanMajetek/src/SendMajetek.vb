@@ -48,17 +48,16 @@ Public Class SendMajetek
         End If
       Else
         'export do readeru
-        Dim objShell = Type.GetTypeFromProgID("Shell.Application")
-        Dim objShAppli = Activator.CreateInstance(objShell)
+        Dim objShell As New Shell32.Shell()
 
         If Test_dir(arg1, True) Then
           ' The reader is reached through the Shell namespace rather than System.IO. NameSpace
           ' returns Nothing for a path it cannot resolve.
-          Dim fSreader As Shell32.Folder = objShell.InvokeMember("NameSpace", System.Reflection.BindingFlags.InvokeMethod, Nothing, objShAppli, New Object() {arg1})
+          Dim fSreader As Shell32.Folder = objShell.NameSpace(arg1)
           If Not Test_dir(arg1 & "\data", True) Then fSreader.NewFolder("data", System.Reflection.Missing.Value)
-          fSreader = objShell.InvokeMember("NameSpace", System.Reflection.BindingFlags.InvokeMethod, Nothing, objShAppli, New Object() {arg1 & "\data"})
+          fSreader = objShell.NameSpace(arg1 & "\data")
           Dim FolderPodZ = System.IO.Directory.GetCurrentDirectory & "\data"
-          Dim fpody As Shell32.Folder = objShell.InvokeMember("NameSpace", System.Reflection.BindingFlags.InvokeMethod, Nothing, objShAppli, New Object() {FolderPodZ})
+          Dim fpody As Shell32.Folder = objShell.NameSpace(FolderPodZ)
           If Not IsNothing(fpody) Then
             'copy Majetky
             Dim Files_dm = IO.Directory.GetFiles(FolderPodZ, "*dm.csv")
@@ -89,9 +88,8 @@ Public Class SendMajetek
   Private Function Test_dir(path1 As String, isShell As Boolean) As Boolean
     Dim Vysledek As Boolean = False
     If isShell Then
-      Dim objType1 = Type.GetTypeFromProgID("Shell.Application")
-      Dim objShell As Object = Activator.CreateInstance(objType1)
-      Dim fo_sreader As Shell32.Folder = objType1.InvokeMember("NameSpace", System.Reflection.BindingFlags.InvokeMethod, Nothing, objShell, New Object() {path1})
+      Dim objShell As New Shell32.Shell()
+      Dim fo_sreader As Shell32.Folder = objShell.NameSpace(path1)
       Vysledek = Not IsNothing(fo_sreader)
     Else
       Vysledek = System.IO.Directory.Exists(path1)
