@@ -136,6 +136,8 @@ Public Class MajetekSqlTests
                      Odesli(okno, {"1", "majetek", "M001", "2", "Židle", "20240101_#ctecka1.dat"},
                                   {"2", "drobny", "D001", "4", "Lampa", "20240101_#ctecka1.dat"})
                      Assert.Equal({"Info: Odeslání dokončeno."}, Ui.Zpravy)
+                     ' The grid is emptied, so it can't be sent again.
+                     Assert.False(okno.BExpData.Enabled)
                  End Sub)
         Assert.Equal("5", s.Sql(a, "SELECT Pozn2 FROM IM WHERE Cislo = 'M001'"))
         Assert.Equal("ctecka1", s.Sql(a, "SELECT Ident FROM IM WHERE Cislo = 'M001'"))

@@ -482,6 +482,7 @@ Public Class SendData
         progress.Close()
         Main.Enabled = True
         Main.GVData.Rows.Clear()
+        Main.BExpData.Enabled = False
 
         ' The grid has already been cleared whatever the result. On success, when newFile is set,
         ' BNaslouchat is clicked instead of showing the message.
