@@ -78,11 +78,7 @@ Public Class SouboryTests
     Public Sub Cesta_ZarizeniVybraneVeSlozce()
         Ui.Spust(Sub(slozka)
                      Dim okno = Otevri(slozka)
-                     Dim zar = Path.Combine(slozka, "zarizeni", "SMajetek")
-                     Directory.CreateDirectory(zar)
-                     okno.RBZar.Checked = True
-                     Ui.NaDialog = Vyber(zar)
-                     okno.BPathSReader.PerformClick()
+                     Dim zar = Zarizeni(okno, slozka)
                      Assert.Equal(zar.Replace("/", "\"), okno.LPathSReader.Text)
                      Assert.EndsWith("zarizeni\SMajetek", okno.LPathSreaderNice.Text)
                      ' A cancelled dialog keeps the path.
@@ -177,13 +173,10 @@ Public Class SouboryTests
     Public Sub NacteniDat_ZarizeniPresShell()
         Ui.Spust(Sub(slozka)
                      Dim okno = Otevri(slozka)
-                     Dim zar = Path.Combine(slozka, "zarizeni", "SMajetek")
+                     Dim zar = Zarizeni(okno, slozka)
                      Directory.CreateDirectory(Path.Combine(zar, "data"))
                      File.WriteAllLines(Path.Combine(zar, "data", "a.dat"), {"1;IM;100;2;Stůl"})
                      File.WriteAllText(Path.Combine(zar, "data", "dm.csv"), "x")
-                     okno.RBZar.Checked = True
-                     Ui.NaDialog = Vyber(zar)
-                     okno.BPathSReader.PerformClick()
                      okno.BNacteniDat.PerformClick()
                      Assert.Equal({"Info: Data přenesena."}, Ui.Zpravy)
                      Assert.Equal({"dm.csv"}, Directory.GetFiles(Path.Combine(zar, "data")).Select(Function(f) Path.GetFileName(f)))
