@@ -160,6 +160,23 @@ Public Class MajetekSqlTests
     End Sub
 
     <Fact>
+    Public Sub OdeslaniDat_RadekBezFirmyJdeDoVychoziDatabaze()
+        Dim a = s.Katalog(), b = s.Katalog()
+        Ui.Spust(Sub(slozka)
+                     s.Nastav(slozka, a, firmy:={"22222222;Firma B;" & b})
+                     ' The last row's company cell is left empty (Nothing).
+                     Odesli(Hlavni(), {"1", "majetek", "M001", "2", "Židle", "s_$22222222.dat", "22222222"},
+                                      {"2", "majetek", "M002", "1", "Stůl", "s.dat", ""},
+                                      {"3", "drobny", "D001", "4", "Lampa", "s.dat"})
+                     Assert.Equal({"Info: Odeslání dokončeno."}, Ui.Zpravy)
+                 End Sub)
+        Assert.Equal("5", s.Sql(b, "SELECT Pozn2 FROM IM WHERE Cislo = 'M001'"))
+        Assert.Equal("3", s.Sql(a, "SELECT Pozn2 FROM IM WHERE Cislo = 'M001'"))
+        Assert.Equal("1", s.Sql(a, "SELECT Pozn2 FROM IM WHERE Cislo = 'M002'"))
+        Assert.Equal("4", s.Sql(a, "SELECT Pozn2 FROM DM WHERE Cislo = 'D001'"))
+    End Sub
+
+    <Fact>
     Public Sub SmazaniPoznamek_AnoVyprazdniPozn2()
         Dim a = s.Katalog()
         s.Sql(a, "UPDATE DM SET Pozn2 = '7'")

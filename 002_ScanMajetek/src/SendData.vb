@@ -253,12 +253,12 @@ Public Class SendData
                     Dim radekPohoda As String = ""
 
                     If dataRedukc.getlength(0) > 6 Then
-                        Dim dtb As String = dtbs
+                        Dim dtb As String = e.Argument(3)
 
-                        ' dtbs is not reset per row. A row whose column 6 value is not 8
-                        ' characters keeps the database chosen by an earlier row, and so does a
-                        ' key with no match in listFirem.
-                        If dataRedukc(6, radek) <> "" And dataRedukc(6, radek).length = 8 Then
+                        ' Each row starts from the configured database. A row whose column 6 value
+                        ' is empty or not 8 characters, or a key with no match in listFirem, uses it.
+                        dtbs = ""
+                        If dataRedukc(6, radek) <> "" AndAlso dataRedukc(6, radek).length = 8 Then
                             dtbs = GetDatabaze(dataRedukc(6, radek), listFirem)
                         End If
 
@@ -358,9 +358,10 @@ Public Class SendData
                     Dim radekPohoda As String = ""
 
                     If dataRedukc.getlength(0) > 6 Then
-                        Dim dtb As String = dtbs
+                        Dim dtb As String = e.Argument(3)
 
-                        If dataRedukc(6, radek) <> "" And dataRedukc(6, radek).length = 8 Then
+                        dtbs = ""
+                        If dataRedukc(6, radek) <> "" AndAlso dataRedukc(6, radek).length = 8 Then
                             dtbs = GetDatabaze(dataRedukc(6, radek), listFirem)
                         End If
 
