@@ -177,6 +177,20 @@ Public Class MajetekSqlTests
     End Sub
 
     <Fact>
+    Public Sub OdeslaniDat_PrictePocetSDesetinnouCarkou()
+        Dim a = s.Katalog()
+        s.Sql(a, "UPDATE DM SET Pozn2 = '0.5' WHERE Cislo = 'D001'")
+        Ui.Spust(Sub(slozka)
+                     s.Nastav(slozka, a)
+                     Odesli(Hlavni(), {"1", "majetek", "M001", "1,5", "Židle", "s.dat"},
+                                      {"2", "majetek", "M001", "1", "Židle", "s.dat"},
+                                      {"3", "drobny", "D001", "1", "Lampa", "s.dat"})
+                 End Sub)
+        Assert.Equal("5.5", s.Sql(a, "SELECT Pozn2 FROM IM WHERE Cislo = 'M001'"))
+        Assert.Equal("1.5", s.Sql(a, "SELECT Pozn2 FROM DM WHERE Cislo = 'D001'"))
+    End Sub
+
+    <Fact>
     Public Sub SmazaniPoznamek_AnoVyprazdniPozn2()
         Dim a = s.Katalog()
         s.Sql(a, "UPDATE DM SET Pozn2 = '7'")

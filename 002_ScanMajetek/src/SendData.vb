@@ -309,14 +309,16 @@ Public Class SendData
                             poznamka = ""
                         End If
 
-                        Dim nalezenaNum As Integer = 0
-                        Integer.TryParse(poznamka, nalezenaNum)
-                        Dim nahrazovanaNum As Integer = 0
-                        Integer.TryParse(dataRedukc(3, radek), nahrazovanaNum)
+                        Dim nalezenaNum As Double = 0
+                        Double.TryParse(poznamka, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, nalezenaNum)
+                        Dim nahrazovanaNum As Double = 0
+                        Double.TryParse(dataRedukc(3, radek), nahrazovanaNum)
 
                         ' Adds the counted value to the number already in Pozn2. Example: Pozn2
-                        ' "4" and a count of "3" write "7". When Pozn2 is 0, empty or not an
-                        ' integer, the counted text is written as it is, with "," turned into ".".
+                        ' "4" and a count of "3" write "7", Pozn2 "0.5" and a count of "1,5" write
+                        ' "2". Pozn2 is read with ".", as it is written, and the count in the
+                        ' current culture, as DejSumPole writes it. When Pozn2 is 0, empty or not a
+                        ' number, the counted text is written as it is, with "," turned into ".".
                         If nalezenaNum > 0 Then
                             nahrazovanaNum = nalezenaNum + nahrazovanaNum
                             dataRedukc(3, radek) = nahrazovanaNum.ToString
@@ -408,10 +410,10 @@ Public Class SendData
                             poznamka = ""
                         End If
 
-                        Dim nalezenaNum As Integer = 0
-                        Integer.TryParse(poznamka, nalezenaNum)
-                        Dim nahrazovanaNum As Integer = 0
-                        Integer.TryParse(dataRedukc(3, radek), nahrazovanaNum)
+                        Dim nalezenaNum As Double = 0
+                        Double.TryParse(poznamka, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, nalezenaNum)
+                        Dim nahrazovanaNum As Double = 0
+                        Double.TryParse(dataRedukc(3, radek), nahrazovanaNum)
 
                         If nalezenaNum > 0 Then
                             nahrazovanaNum = nalezenaNum + nahrazovanaNum
