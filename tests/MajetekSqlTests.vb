@@ -191,6 +191,25 @@ Public Class MajetekSqlTests
     End Sub
 
     <Fact>
+    Public Sub OdeslaniDat_ChybuHlasiAZapiseLog()
+        Dim a = s.Katalog()
+        Ui.Spust(Sub(slozka)
+                     s.Nastav(slozka, a)
+                     Dim okno = Hlavni()
+                     ' A count that is no number fails while the rows are summed.
+                     Odesli(okno, {"1", "majetek", "M001", "2", "Židle", "s.dat"}, {"2", "majetek", "M001", "x", "Židle", "s.dat"})
+                     Assert.StartsWith("Chyba: Nahlášena chyba:", Ui.Zpravy.Single())
+                     ' An optional column that the table lacks fails the update after an unknown item.
+                     Ui.Zpravy.Clear()
+                     okno.ChBVolParam.Checked = True
+                     okno.TBVolParam2.Text = "Neni"
+                     Odesli(okno, {"1", "majetek", "X999", "1", "Nic", "s.dat"}, {"2", "majetek", "M001", "2", "Židle", "s.dat"})
+                     Assert.StartsWith("Chyba: Nahlášena chyba:", Ui.Zpravy.Single())
+                     Assert.Equal({"1;majetek;X999;1;Nic;s.dat;"}, File.ReadAllLines(Path.Combine(slozka, "data", "log.txt")))
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SmazaniPoznamek_AnoVyprazdniPozn2()
         Dim a = s.Katalog()
         s.Sql(a, "UPDATE DM SET Pozn2 = '7'")

@@ -244,8 +244,9 @@ Public Class SendData
         ' A database name containing ".mdb" takes the file path through Jet OleDb. Any other name
         ' is used as a SQL Server catalog.
         If dtbs.ToLower.Contains(".mdb") Then
+            Dim tw As StreamWriter = Nothing, connection As OleDbConnection = Nothing, connection0 As OleDbConnection = Nothing
             Try
-                Dim tw As New StreamWriter(cestaLog)
+                tw = New StreamWriter(cestaLog)
 
                 Dim obsluha As New ObsluhaNastaveni
 
@@ -280,12 +281,12 @@ Public Class SendData
                     ' Runs before every row, so each null or blank Pozn2 in IM and DM is already
                     ' '0' when read below.
                     Note_0(True, Pohoda)
-                    Dim connection As New OleDbConnection(Pohoda)
+                    connection = New OleDbConnection(Pohoda)
                     connection.Open()
                     Dim cmd As New OleDbCommand
                     cmd.Connection = connection
 
-                    Dim connection0 As New OleDbConnection(Pohoda)
+                    connection0 = New OleDbConnection(Pohoda)
                     connection0.Open()
                     Dim cmd0 As New OleDbCommand
                     cmd0.Connection = connection0
@@ -350,10 +351,17 @@ Public Class SendData
             Catch ex As Exception
                 MessageBox.Show("Nahlášena chyba: " & ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 e.Result = False
+            Finally
+                ' Also on an error or an early exit: the log keeps its lines and is released, and
+                ' closing a connection closes its reader.
+                If tw IsNot Nothing Then tw.Close()
+                If connection IsNot Nothing Then connection.Close()
+                If connection0 IsNot Nothing Then connection0.Close()
             End Try
         Else
+            Dim tw As StreamWriter = Nothing, connection As SqlConnection = Nothing, connection0 As SqlConnection = Nothing
             Try
-                Dim tw As New StreamWriter(cestaLog)
+                tw = New StreamWriter(cestaLog)
 
                 For radek As Integer = 0 To radekCnt
 
@@ -380,7 +388,7 @@ Public Class SendData
                     End If
 
                     Note_0(False, radekPohoda)
-                    Dim connection As New SqlConnection(radekPohoda)
+                    connection = New SqlConnection(radekPohoda)
                     Dim cmd As New SqlCommand
                     ' Local date in yyyy-MM-dd form. It is written only when the date column name
                     ' is set.
@@ -389,7 +397,7 @@ Public Class SendData
                     connection.Open()
                     cmd.Connection = connection
 
-                    Dim connection0 As New SqlConnection(radekPohoda)
+                    connection0 = New SqlConnection(radekPohoda)
                     Dim cmd0 As New SqlCommand
                     connection0.Open()
                     cmd0.Connection = connection0
@@ -475,6 +483,12 @@ Public Class SendData
             Catch ex As Exception
                 MessageBox.Show("Nahlášena chyba: " & ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 e.Result = False
+            Finally
+                ' Also on an error or an early exit: the log keeps its lines and is released, and
+                ' closing a connection closes its reader.
+                If tw IsNot Nothing Then tw.Close()
+                If connection IsNot Nothing Then connection.Close()
+                If connection0 IsNot Nothing Then connection0.Close()
             End Try
         End If
     End Sub
@@ -487,9 +501,12 @@ Public Class SendData
         Main.GVData.Rows.Clear()
         Main.BExpData.Enabled = False
 
-        ' The grid has already been cleared whatever the result. On success, when newFile is set,
-        ' BNaslouchat is clicked instead of showing the message.
-        If e.Result Then
+        ' The grid has already been cleared whatever the result. A failure outside DoWork's Try
+        ' blocks is reported as they report theirs. On success, when newFile is set, BNaslouchat
+        ' is clicked instead of showing the message.
+        If e.Error IsNot Nothing Then
+            MessageBox.Show("Nahlášena chyba: " & e.Error.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        ElseIf e.Result Then
             If Main.newFile Then
                 Main.BNaslouchat.PerformClick()
             Else
