@@ -185,6 +185,22 @@ Public Class SouboryTests
     End Sub
 
     <Fact>
+    Public Sub NacteniDat_ZarizeniVybranaPrimoSlozkaData()
+        Ui.Spust(Sub(slozka)
+                     Dim okno = Otevri(slozka)
+                     ' The device's data folder itself is chosen, named as the device names it.
+                     Dim data = Path.Combine(Zarizeni(okno, slozka), "Data")
+                     Directory.CreateDirectory(data)
+                     Ui.NaDialog = Vyber(data)
+                     okno.BPathSReader.PerformClick()
+                     File.WriteAllLines(Path.Combine(data, "a.dat"), {"1;IM;100;2;Stůl"})
+                     okno.BNacteniDat.PerformClick()
+                     Assert.Equal({"Info: Data přenesena."}, Ui.Zpravy)
+                     Assert.Empty(Directory.GetFiles(data))
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub NacteniDat_SpatnyPocetPolozekHlasenARadekVynechan()
         Ui.Spust(Sub(slozka)
                      Dim okno = Otevri(slozka)

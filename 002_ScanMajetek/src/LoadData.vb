@@ -153,7 +153,7 @@ Public Class LoadData
                     Dim shell As New Shell32.Shell
                     shell = New Shell32.Shell
                     Dim sdilFolder As Shell32.Folder2
-                    If cestaNice.Substring(cestaNice.Length - 4, 4) = "data" Then
+                    If cesta.Substring(cesta.Length - 5, 5).ToLower = "\data" Then
                         sdilFolder = shell.NameSpace(cesta)
                     Else
                         sdilFolder = shell.NameSpace(cesta & "\data")

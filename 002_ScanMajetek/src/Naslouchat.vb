@@ -106,7 +106,7 @@ Public Class Naslouchat
             Dim cesta As String = .LPathSReader.Text
 
 
-            If cesta.Substring(cesta.Length - 4, 4).ToLower <> "data" Then
+            If cesta.Substring(cesta.Length - 5, 5).ToLower <> "\data" Then
                 cesta = cesta & "\data"
             End If
             arguments(0) = cesta

@@ -16,9 +16,9 @@ Public Class SendMajetek
       Dim HlForm As Hlavni = My.Forms.Hlavni
 
       ' Strips a trailing "\data" so that arg1 names the root folder. For example, "E:\scan\data"
-      ' becomes "E:\scan". A path shorter than 4 characters throws here and ends in the Catch
+      ' becomes "E:\scan". A path shorter than 5 characters throws here and ends in the Catch
       ' below.
-      If arg1.Substring(arg1.Length - 4, 4).ToLower = "data" Then
+      If arg1.Substring(arg1.Length - 5, 5).ToLower = "\data" Then
         arg1 = arg1.Substring(0, arg1.Length - 5)
       End If
 
