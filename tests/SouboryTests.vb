@@ -267,6 +267,23 @@ Public Class SouboryTests
     End Sub
 
     <Fact>
+    Public Sub Naslouchat_PulzujiciPopisekMeniJenVlaknoOkna()
+        Ui.Spust(Sub(slozka)
+                     Dim okno = Otevri(slozka)
+                     Dim zdroj = DropBox(okno, slozka)
+                     ' The worker finds the file only after it has pulsed the label once.
+                     Control.CheckForIllegalCrossThreadCalls = True
+                     Ui.NaDialog = Sub(f)
+                                       AddHandler f.FormClosing, Sub() Control.CheckForIllegalCrossThreadCalls = False
+                                       If Not File.Exists(Path.Combine(zdroj, "a.dat")) Then File.WriteAllLines(Path.Combine(zdroj, "a.dat"), {"1;IM;100;2;Stůl"})
+                                   End Sub
+                     okno.BNaslouchat.PerformClick()
+                     Control.CheckForIllegalCrossThreadCalls = False
+                     Assert.True(File.Exists(Path.Combine(slozka, "import", "a.dat")))
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Naslouchat_ZarizeniNovySouborSpustiImport()
         Ui.Spust(Sub(slozka)
                      Dim okno = Otevri(slozka)

@@ -56,7 +56,7 @@ Public Class Naslouchat
             ' 30 and the folder is checked. One full grow-and-shrink cycle is 40 steps, about 12
             ' s.
             If cykler > 2 Then
-                LSledovat.Font = New Drawing.Font("Microsoft Sans Serif", velikost, Drawing.FontStyle.Bold Or Drawing.FontStyle.Underline)
+                BGW1.ReportProgress(velikost)
                 If DolaTex Then
                     velikost = velikost + 1
                 Else
@@ -75,11 +75,12 @@ Public Class Naslouchat
 
     ''' <summary>
     ''' Clearing newFile makes the closing handler restore the user's settings instead of starting
-    ''' an import.
+    ''' an import. The cancel also clears a file that the worker finds after this click.
     ''' </summary>
     Private Sub BKonec_Click(sender As Object, e As EventArgs) Handles BKonec.Click
         konec = True
         newFile = False
+        BGW1.CancelAsync()
 
     End Sub
 
@@ -146,7 +147,7 @@ Public Class Naslouchat
     End Sub
 
     Private miniClose As Boolean = False
-    Private WithEvents BGW1 As New System.ComponentModel.BackgroundWorker
+    Private WithEvents BGW1 As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True, .WorkerSupportsCancellation = True}
     Private path1 As String
     Private dropBox As Boolean
     Private Sub BGW1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BGW1.DoWork
@@ -160,10 +161,21 @@ Public Class Naslouchat
     End Sub
 
     ''' <summary>
+    ''' Runs on the UI thread: the label takes the font size that Wait reports, and the old font is
+    ''' released.
+    ''' </summary>
+    Private Sub BGW1_ProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles BGW1.ProgressChanged
+        Dim stary As Drawing.Font = LSledovat.Font
+        LSledovat.Font = New Drawing.Font("Microsoft Sans Serif", e.ProgressPercentage, Drawing.FontStyle.Bold Or Drawing.FontStyle.Underline)
+        stary.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' Runs on the UI thread after polling stops. It hands the result to Hlavni before closing,
-    ''' because the closing handler reads it.
+    ''' because the closing handler reads it. A stop pressed meanwhile wins over a found file.
     ''' </summary>
     Private Sub BGW1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BGW1.RunWorkerCompleted
+        If BGW1.CancellationPending Then newFile = False
         Hlavni.newFile = newFile
         miniClose = True
         Me.Close()
