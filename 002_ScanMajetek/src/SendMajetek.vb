@@ -77,7 +77,7 @@ Public Class SendMajetek
       End If
 
     Catch ex As Exception
-      MessageBox.Show("Nahlášena chyba: " + ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
+      chyba = "Nahlášena chyba: " + ex.Message
     End Try
 
   End Sub
@@ -105,7 +105,7 @@ Public Class SendMajetek
         File.Copy(folderZ & "\" & fileName, folderKam & "\" & fileName)
       End If
     Catch ex As Exception
-      MessageBox.Show("Nahlášena chyba: " + ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
+      chyba = "Nahlášena chyba: " + ex.Message
     End Try
   End Sub
   Private Sub BGW1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BGW1.RunWorkerCompleted
