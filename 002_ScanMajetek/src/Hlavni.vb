@@ -238,9 +238,11 @@ Public Class Hlavni
                 End If
                 pozdelsl = pozice
                 If prvni = True Then
-                    ' After the first separator the search resumes 5 characters later, so
-                    ' backslashes in that span aren't treated as separators.
-                    pozdelsl = pozdelsl + 5
+                    ' When another backslash follows the first separator (a device path,
+                    ' "::{...}\\\?\usb#..."), the search resumes 5 characters later, so backslashes
+                    ' in that span aren't treated as separators. After a drive ("C:\abc\...") it
+                    ' resumes at the next character, so a short first folder is kept.
+                    If Path.Substring(pozice + 1).StartsWith("\") Then pozdelsl = pozdelsl + 5 Else pozdelsl = pozdelsl + 1
                     prvni = False
                 Else
                     pozdelsl = pozdelsl + 1
