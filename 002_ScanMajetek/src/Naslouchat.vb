@@ -8,7 +8,7 @@ Public Class Naslouchat
     Private newFile As Boolean = False
     ''' <summary>
     ''' Sets newFile once any item name contains ".dat", ignoring case. It never clears the flag;
-    ''' only Load and BKonec do.
+    ''' only Load, BKonec and the completion after a stop do.
     ''' </summary>
     Private Sub SeeFile()
         If path1 <> "" Then
