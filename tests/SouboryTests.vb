@@ -185,6 +185,22 @@ Public Class SouboryTests
     End Sub
 
     <Fact>
+    Public Sub NacteniDat_ZarizeniVybranaPrimoSlozkaData()
+        Ui.Spust(Sub(slozka)
+                     Dim okno = Otevri(slozka)
+                     ' The device's data folder itself is chosen, named as the device names it.
+                     Dim data = Path.Combine(Zarizeni(okno, slozka), "Data")
+                     Directory.CreateDirectory(data)
+                     Ui.NaDialog = Vyber(data)
+                     okno.BPathSReader.PerformClick()
+                     File.WriteAllLines(Path.Combine(data, "a.dat"), {"1;IM;100;2;Stůl"})
+                     okno.BNacteniDat.PerformClick()
+                     Assert.Equal({"Info: Data přenesena."}, Ui.Zpravy)
+                     Assert.Empty(Directory.GetFiles(data))
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub NacteniDat_SpatnyPocetPolozekHlasenARadekVynechan()
         Ui.Spust(Sub(slozka)
                      Dim okno = Otevri(slozka)
@@ -247,6 +263,23 @@ Public Class SouboryTests
                      Assert.True(File.Exists(Path.Combine(slozka, "import", "a.dat")))
                      Ui.Cekej(Function() Hlaseni("Nenalezen soubor s daty"))
                      Assert.True(okno.Visible)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Naslouchat_PulzujiciPopisekMeniJenVlaknoOkna()
+        Ui.Spust(Sub(slozka)
+                     Dim okno = Otevri(slozka)
+                     Dim zdroj = DropBox(okno, slozka)
+                     ' The worker finds the file only after it has pulsed the label once.
+                     Control.CheckForIllegalCrossThreadCalls = True
+                     Ui.NaDialog = Sub(f)
+                                       AddHandler f.FormClosing, Sub() Control.CheckForIllegalCrossThreadCalls = False
+                                       If Not File.Exists(Path.Combine(zdroj, "a.dat")) Then File.WriteAllLines(Path.Combine(zdroj, "a.dat"), {"1;IM;100;2;Stůl"})
+                                   End Sub
+                     okno.BNaslouchat.PerformClick()
+                     Control.CheckForIllegalCrossThreadCalls = False
+                     Assert.True(File.Exists(Path.Combine(slozka, "import", "a.dat")))
                  End Sub)
     End Sub
 

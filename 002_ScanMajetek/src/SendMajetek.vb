@@ -16,9 +16,9 @@ Public Class SendMajetek
       Dim HlForm As Hlavni = My.Forms.Hlavni
 
       ' Strips a trailing "\data" so that arg1 names the root folder. For example, "E:\scan\data"
-      ' becomes "E:\scan". A path shorter than 4 characters throws here and ends in the Catch
+      ' becomes "E:\scan". A path shorter than 5 characters throws here and ends in the Catch
       ' below.
-      If arg1.Substring(arg1.Length - 4, 4).ToLower = "data" Then
+      If arg1.Substring(arg1.Length - 5, 5).ToLower = "\data" Then
         arg1 = arg1.Substring(0, arg1.Length - 5)
       End If
 
@@ -77,7 +77,7 @@ Public Class SendMajetek
       End If
 
     Catch ex As Exception
-      MessageBox.Show("Nahlášena chyba: " + ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
+      chyba = "Nahlášena chyba: " + ex.Message
     End Try
 
   End Sub
@@ -105,7 +105,7 @@ Public Class SendMajetek
         File.Copy(folderZ & "\" & fileName, folderKam & "\" & fileName)
       End If
     Catch ex As Exception
-      MessageBox.Show("Nahlášena chyba: " + ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
+      chyba = "Nahlášena chyba: " + ex.Message
     End Try
   End Sub
   Private Sub BGW1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BGW1.RunWorkerCompleted
