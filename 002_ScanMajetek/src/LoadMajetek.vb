@@ -72,86 +72,83 @@ Public Class LoadMajetek
                         Exit For
                     End If
                     Dim conStr As String = "Provider=microsoft.Jet.oledb.4.0;Data Source=" & PathMDB
-                    Using conn As New System.Data.OleDb.OleDbConnection(conStr)
-                        conn.Open()
+                    Dim conn As New System.Data.OleDb.OleDbConnection(conStr)
+                    conn.Open()
 
-                        Dim dtReader As System.Data.OleDb.OleDbDataReader
-                        Dim sqlQuery As System.Data.OleDb.OleDbCommand = New System.Data.OleDb.OleDbCommand
-                        sqlQuery.Connection = conn
-                        sqlQuery.CommandText = "SELECT [ID], [Cislo], [SText], [DatZar], [Kc], [KcZust] FROM [IM]"
-                        dtReader = sqlQuery.ExecuteReader()
+                    Dim dtReader As System.Data.OleDb.OleDbDataReader
+                    Dim sqlQuery As System.Data.OleDb.OleDbCommand = New System.Data.OleDb.OleDbCommand
+                    sqlQuery.Connection = conn
+                    sqlQuery.CommandText = "SELECT [ID], [Cislo], [SText], [DatZar], [Kc], [KcZust] FROM [IM]"
+                    dtReader = sqlQuery.ExecuteReader()
 
-                        Dim filename As String = Dej_fileName(dbEmpty, IcZak, "dm.csv")
-                        If File.Exists(filename) Then
-                            File.Delete(filename)
-                        End If
-                        ' Any existing file is replaced. This UTF-8 encoding writes a byte order mark.
-                        Using objWriter As New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
-                            objWriter.WriteLine("ID;Číslo;Název;Datum Zařazení;Cena;Zůstatek")
-                            While (dtReader.Read())
-                                Dim ID As String = ""
-                                ' Null columns become empty fields. Other values go through the implicit
-                                ' string conversion, so dates and amounts follow the current culture.
-                                ' Fields are written unquoted between semicolons.
-                                If dtReader.IsDBNull(0) = False Then ID = dtReader("ID")
-                                Dim cislo As String = ""
-                                If dtReader.IsDBNull(1) = False Then cislo = dtReader("Cislo")
-                                Dim nazev As String = ""
-                                If dtReader.IsDBNull(2) = False Then nazev = dtReader("SText")
-                                Dim dtpZar As String = ""
-                                If dtReader.IsDBNull(3) = False Then dtpZar = dtReader("DatZar")
-                                Dim celkemCena As String = ""
-                                If dtReader.IsDBNull(4) = False Then celkemCena = dtReader("Kc")
-                                Dim zustatek As String = ""
-                                If dtReader.IsDBNull(5) = False Then zustatek = dtReader("KcZust")
+                    Dim filename As String = Dej_fileName(dbEmpty, IcZak, "dm.csv")
+                    If File.Exists(filename) Then
+                        File.Delete(filename)
+                    End If
+                    ' Any existing file is replaced. This UTF-8 encoding writes a byte order mark.
+                    Dim objWriter As New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
+                    objWriter.WriteLine("ID;Číslo;Název;Datum Zařazení;Cena;Zůstatek")
+                    While (dtReader.Read())
+                        Dim ID As String = ""
+                        ' Null columns become empty fields. Other values go through the implicit
+                        ' string conversion, so dates and amounts follow the current culture.
+                        ' Fields are written unquoted between semicolons.
+                        If dtReader.IsDBNull(0) = False Then ID = dtReader("ID")
+                        Dim cislo As String = ""
+                        If dtReader.IsDBNull(1) = False Then cislo = dtReader("Cislo")
+                        Dim nazev As String = ""
+                        If dtReader.IsDBNull(2) = False Then nazev = dtReader("SText")
+                        Dim dtpZar As String = ""
+                        If dtReader.IsDBNull(3) = False Then dtpZar = dtReader("DatZar")
+                        Dim celkemCena As String = ""
+                        If dtReader.IsDBNull(4) = False Then celkemCena = dtReader("Kc")
+                        Dim zustatek As String = ""
+                        If dtReader.IsDBNull(5) = False Then zustatek = dtReader("KcZust")
 
-                                objWriter.WriteLine(ID & ";" & cislo & ";" & nazev & ";" & dtpZar & ";" & celkemCena & ";" & zustatek)
-                            End While
-                            objWriter.Close()
-                        End Using
-                        ' The reader must be closed before the same command runs the next query on
-                        ' this connection.
-                        dtReader.Close()
+                        objWriter.WriteLine(ID & ";" & cislo & ";" & nazev & ";" & dtpZar & ";" & celkemCena & ";" & zustatek)
+                    End While
+                    objWriter.Close()
+                    ' The reader must be closed before the same command runs the next query on
+                    ' this connection.
+                    dtReader.Close()
 
-                        ' Kc is selected before KcJedn, but the row is written as unit price, count,
-                        ' then total, matching the header.
-                        sqlQuery.CommandText = "SELECT [ID], [Cislo], [SText], [Datum], [Kc], [KcJedn], [Pocet], [RelTpDM] FROM [DM]"
-                        dtReader = sqlQuery.ExecuteReader()
+                    ' Kc is selected before KcJedn, but the row is written as unit price, count,
+                    ' then total, matching the header.
+                    sqlQuery.CommandText = "SELECT [ID], [Cislo], [SText], [Datum], [Kc], [KcJedn], [Pocet], [RelTpDM] FROM [DM]"
+                    dtReader = sqlQuery.ExecuteReader()
 
-                        filename = Dej_fileName(dbEmpty, IcZak, "dhm.csv")
-                        If File.Exists(filename) Then
-                            File.Delete(filename)
-                        End If
-                        Using objWriter As New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
-                            objWriter.WriteLine("ID;Číslo;Název;Datum;Jednotková cena;Počet;Cena celkem;Typ")
-                            While (dtReader.Read())
-                                Dim ID As String = ""
-                                If dtReader.IsDBNull(0) = False Then ID = dtReader("ID")
-                                Dim cislo As String = ""
-                                If dtReader.IsDBNull(1) = False Then cislo = dtReader("Cislo")
-                                Dim nazev As String = ""
-                                If dtReader.IsDBNull(2) = False Then nazev = dtReader("SText")
-                                Dim datum As String = ""
-                                If dtReader.IsDBNull(3) = False Then datum = dtReader("Datum")
-                                Dim celkemCena As String = ""
-                                If dtReader.IsDBNull(4) = False Then celkemCena = dtReader("Kc")
-                                Dim jednotkovaCena As String = ""
-                                If dtReader.IsDBNull(5) = False Then jednotkovaCena = dtReader("KcJedn")
-                                Dim pocet As String = ""
-                                If dtReader.IsDBNull(6) = False Then pocet = dtReader("Pocet")
-                                Dim typMaj As String = ""
-                                If dtReader.IsDBNull(7) = False Then typMaj = dtReader("RelTpDM")
-                                ' Only codes 4 and 5 get a label; any other value is written as read.
-                                If typMaj = "4" Then typMaj = "Hmotný"
-                                If typMaj = "5" Then typMaj = "Nehmotný"
+                    filename = Dej_fileName(dbEmpty, IcZak, "dhm.csv")
+                    If File.Exists(filename) Then
+                        File.Delete(filename)
+                    End If
+                    objWriter = New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
+                    objWriter.WriteLine("ID;Číslo;Název;Datum;Jednotková cena;Počet;Cena celkem;Typ")
+                    While (dtReader.Read())
+                        Dim ID As String = ""
+                        If dtReader.IsDBNull(0) = False Then ID = dtReader("ID")
+                        Dim cislo As String = ""
+                        If dtReader.IsDBNull(1) = False Then cislo = dtReader("Cislo")
+                        Dim nazev As String = ""
+                        If dtReader.IsDBNull(2) = False Then nazev = dtReader("SText")
+                        Dim datum As String = ""
+                        If dtReader.IsDBNull(3) = False Then datum = dtReader("Datum")
+                        Dim celkemCena As String = ""
+                        If dtReader.IsDBNull(4) = False Then celkemCena = dtReader("Kc")
+                        Dim jednotkovaCena As String = ""
+                        If dtReader.IsDBNull(5) = False Then jednotkovaCena = dtReader("KcJedn")
+                        Dim pocet As String = ""
+                        If dtReader.IsDBNull(6) = False Then pocet = dtReader("Pocet")
+                        Dim typMaj As String = ""
+                        If dtReader.IsDBNull(7) = False Then typMaj = dtReader("RelTpDM")
+                        ' Only codes 4 and 5 get a label; any other value is written as read.
+                        If typMaj = "4" Then typMaj = "Hmotný"
+                        If typMaj = "5" Then typMaj = "Nehmotný"
 
-                                objWriter.WriteLine(ID & ";" & cislo & ";" & nazev & ";" & datum & ";" & jednotkovaCena & ";" & pocet & ";" & celkemCena & ";" & typMaj)
-                            End While
-                            objWriter.Close()
-                        End Using
+                        objWriter.WriteLine(ID & ";" & cislo & ";" & nazev & ";" & datum & ";" & jednotkovaCena & ";" & pocet & ";" & celkemCena & ";" & typMaj)
+                    End While
+                    objWriter.Close()
 
-                        conn.Close()
-                    End Using
+                    conn.Close()
                     ' This is set once per company, so completion sees only the result of the last
                     ' company processed.
                     e.Result = True
@@ -172,79 +169,76 @@ Public Class LoadMajetek
                     conStr = "Server=" & ServerName & ";" & "Initial Catalog=" & Database & ";" & "User ID=" & NameAdmin & ";" & "Password=" & PassAdmin & "; Trusted_Connection=false;"
                 End If
                 Try
-                    Using Conn As New SqlClient.SqlConnection(conStr)
-                        Dim sC As New SqlClient.SqlCommand
-                        Conn.Open()
-                        sC.Connection = Conn
+                    Dim Conn As New SqlClient.SqlConnection(conStr)
+                    Dim sC As New SqlClient.SqlCommand
+                    Conn.Open()
+                    sC.Connection = Conn
 
-                        Dim dtReader As SqlClient.SqlDataReader
-                        ' These are the same queries and file layouts as the Access branch. Keep both
-                        ' in step when columns change.
-                        sC.CommandText = "SELECT [ID], [Cislo], [SText], [DatZar], [Kc], [KcZust] FROM [IM]"
-                        dtReader = sC.ExecuteReader()
+                    Dim dtReader As SqlClient.SqlDataReader
+                    ' These are the same queries and file layouts as the Access branch. Keep both
+                    ' in step when columns change.
+                    sC.CommandText = "SELECT [ID], [Cislo], [SText], [DatZar], [Kc], [KcZust] FROM [IM]"
+                    dtReader = sC.ExecuteReader()
 
-                        Dim filename As String = Dej_fileName(dbEmpty, IcZak, "dm.csv")
-                        If File.Exists(filename) Then
-                            File.Delete(filename)
-                        End If
-                        Using objWriter As New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
-                            objWriter.WriteLine("ID;Číslo;Název;Datum Zařazení;Cena;Zůstatek")
-                            While (dtReader.Read())
-                                Dim ID As String = ""
-                                If dtReader.IsDBNull(0) = False Then ID = dtReader("ID")
-                                Dim cislo As String = ""
-                                If dtReader.IsDBNull(1) = False Then cislo = dtReader("Cislo")
-                                Dim nazev As String = ""
-                                If dtReader.IsDBNull(2) = False Then nazev = dtReader("SText")
-                                Dim dtpZar As String = ""
-                                If dtReader.IsDBNull(3) = False Then dtpZar = dtReader("DatZar")
-                                Dim celkemCena As String = ""
-                                If dtReader.IsDBNull(4) = False Then celkemCena = dtReader("Kc")
-                                Dim zustatek As String = ""
-                                If dtReader.IsDBNull(5) = False Then zustatek = dtReader("KcZust")
+                    Dim filename As String = Dej_fileName(dbEmpty, IcZak, "dm.csv")
+                    If File.Exists(filename) Then
+                        File.Delete(filename)
+                    End If
+                    Dim objWriter As New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
+                    objWriter.WriteLine("ID;Číslo;Název;Datum Zařazení;Cena;Zůstatek")
+                    While (dtReader.Read())
+                        Dim ID As String = ""
+                        If dtReader.IsDBNull(0) = False Then ID = dtReader("ID")
+                        Dim cislo As String = ""
+                        If dtReader.IsDBNull(1) = False Then cislo = dtReader("Cislo")
+                        Dim nazev As String = ""
+                        If dtReader.IsDBNull(2) = False Then nazev = dtReader("SText")
+                        Dim dtpZar As String = ""
+                        If dtReader.IsDBNull(3) = False Then dtpZar = dtReader("DatZar")
+                        Dim celkemCena As String = ""
+                        If dtReader.IsDBNull(4) = False Then celkemCena = dtReader("Kc")
+                        Dim zustatek As String = ""
+                        If dtReader.IsDBNull(5) = False Then zustatek = dtReader("KcZust")
 
-                                objWriter.WriteLine(ID & ";" & cislo & ";" & nazev & ";" & dtpZar & ";" & celkemCena & ";" & zustatek)
-                            End While
-                            objWriter.Close()
-                        End Using
-                        dtReader.Close()
+                        objWriter.WriteLine(ID & ";" & cislo & ";" & nazev & ";" & dtpZar & ";" & celkemCena & ";" & zustatek)
+                    End While
+                    objWriter.Close()
+                    dtReader.Close()
 
-                        sC.CommandText = "SELECT [ID], [Cislo], [SText], [Datum], [Kc], [KcJedn], [Pocet], [RelTpDM] FROM [DM]"
-                        dtReader = sC.ExecuteReader()
+                    sC.CommandText = "SELECT [ID], [Cislo], [SText], [Datum], [Kc], [KcJedn], [Pocet], [RelTpDM] FROM [DM]"
+                    dtReader = sC.ExecuteReader()
 
-                        filename = Dej_fileName(dbEmpty, IcZak, "dhm.csv")
-                        If File.Exists(filename) Then
-                            File.Delete(filename)
-                        End If
-                        Using objWriter As New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
-                            objWriter.WriteLine("ID;Číslo;Název;Datum;Jednotková cena;Počet;Cena celkem;Typ")
-                            While (dtReader.Read())
-                                Dim ID As String = ""
-                                If dtReader.IsDBNull(0) = False Then ID = dtReader("ID")
-                                Dim cislo As String = ""
-                                If dtReader.IsDBNull(1) = False Then cislo = dtReader("Cislo")
-                                Dim nazev As String = ""
-                                If dtReader.IsDBNull(2) = False Then nazev = dtReader("SText")
-                                Dim datum As String = ""
-                                If dtReader.IsDBNull(3) = False Then datum = dtReader("Datum")
-                                Dim celkemCena As String = ""
-                                If dtReader.IsDBNull(4) = False Then celkemCena = dtReader("Kc")
-                                Dim jednotkovaCena As String = ""
-                                If dtReader.IsDBNull(5) = False Then jednotkovaCena = dtReader("KcJedn")
-                                Dim pocet As String = ""
-                                If dtReader.IsDBNull(6) = False Then pocet = dtReader("Pocet")
-                                Dim typMaj As String = ""
-                                If dtReader.IsDBNull(7) = False Then typMaj = dtReader("RelTpDM")
-                                If typMaj = "4" Then typMaj = "Hmotný"
-                                If typMaj = "5" Then typMaj = "Nehmotný"
+                    filename = Dej_fileName(dbEmpty, IcZak, "dhm.csv")
+                    If File.Exists(filename) Then
+                        File.Delete(filename)
+                    End If
+                    objWriter = New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
+                    objWriter.WriteLine("ID;Číslo;Název;Datum;Jednotková cena;Počet;Cena celkem;Typ")
+                    While (dtReader.Read())
+                        Dim ID As String = ""
+                        If dtReader.IsDBNull(0) = False Then ID = dtReader("ID")
+                        Dim cislo As String = ""
+                        If dtReader.IsDBNull(1) = False Then cislo = dtReader("Cislo")
+                        Dim nazev As String = ""
+                        If dtReader.IsDBNull(2) = False Then nazev = dtReader("SText")
+                        Dim datum As String = ""
+                        If dtReader.IsDBNull(3) = False Then datum = dtReader("Datum")
+                        Dim celkemCena As String = ""
+                        If dtReader.IsDBNull(4) = False Then celkemCena = dtReader("Kc")
+                        Dim jednotkovaCena As String = ""
+                        If dtReader.IsDBNull(5) = False Then jednotkovaCena = dtReader("KcJedn")
+                        Dim pocet As String = ""
+                        If dtReader.IsDBNull(6) = False Then pocet = dtReader("Pocet")
+                        Dim typMaj As String = ""
+                        If dtReader.IsDBNull(7) = False Then typMaj = dtReader("RelTpDM")
+                        If typMaj = "4" Then typMaj = "Hmotný"
+                        If typMaj = "5" Then typMaj = "Nehmotný"
 
-                                objWriter.WriteLine(ID & ";" & cislo & ";" & nazev & ";" & datum & ";" & jednotkovaCena & ";" & pocet & ";" & celkemCena & ";" & typMaj)
-                            End While
-                            objWriter.Close()
-                        End Using
+                        objWriter.WriteLine(ID & ";" & cislo & ";" & nazev & ";" & datum & ";" & jednotkovaCena & ";" & pocet & ";" & celkemCena & ";" & typMaj)
+                    End While
+                    objWriter.Close()
 
-                        Conn.Close()
-                    End Using
+                    Conn.Close()
                     e.Result = True
                 Catch ex As Exception
                     System.Windows.Forms.MessageBox.Show("Nahlášena chyba: " & ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
