@@ -63,6 +63,7 @@ Public Class LoadMajetek
             ' Any name containing ".mdb", in any case, is opened as an Access file through Jet.
             ' Everything else is taken as a SQL Server catalog name.
             If Database.ToLower.Contains(".mdb") Then
+                Dim conn As System.Data.OleDb.OleDbConnection = Nothing, objWriter As System.IO.StreamWriter = Nothing
                 Try
                     Dim bn As New ObsluhaNastaveni
                     Dim PathMDB As String = bn.PathMDB(PathPohoda, Database)
@@ -72,7 +73,7 @@ Public Class LoadMajetek
                         Exit For
                     End If
                     Dim conStr As String = "Provider=microsoft.Jet.oledb.4.0;Data Source=" & PathMDB
-                    Dim conn As New System.Data.OleDb.OleDbConnection(conStr)
+                    conn = New System.Data.OleDb.OleDbConnection(conStr)
                     conn.Open()
 
                     Dim dtReader As System.Data.OleDb.OleDbDataReader
@@ -86,7 +87,7 @@ Public Class LoadMajetek
                         File.Delete(filename)
                     End If
                     ' Any existing file is replaced. This UTF-8 encoding writes a byte order mark.
-                    Dim objWriter As New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
+                    objWriter = New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
                     objWriter.WriteLine("ID;Číslo;Název;Datum Zařazení;Cena;Zůstatek")
                     While (dtReader.Read())
                         Dim ID As String = ""
@@ -157,6 +158,10 @@ Public Class LoadMajetek
                     ' written stay.
                     System.Windows.Forms.MessageBox.Show("Nahlášena chyba: " & ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     e.Result = False
+                Finally
+                    ' Also after an error: the file is released and the connection closed.
+                    If objWriter IsNot Nothing Then objWriter.Close()
+                    If conn IsNot Nothing Then conn.Close()
                 End Try
 
             Else
@@ -168,8 +173,9 @@ Public Class LoadMajetek
                 Else
                     conStr = "Server=" & ServerName & ";" & "Initial Catalog=" & Database & ";" & "User ID=" & NameAdmin & ";" & "Password=" & PassAdmin & "; Trusted_Connection=false;"
                 End If
+                Dim Conn As SqlClient.SqlConnection = Nothing, objWriter As System.IO.StreamWriter = Nothing
                 Try
-                    Dim Conn As New SqlClient.SqlConnection(conStr)
+                    Conn = New SqlClient.SqlConnection(conStr)
                     Dim sC As New SqlClient.SqlCommand
                     Conn.Open()
                     sC.Connection = Conn
@@ -184,7 +190,7 @@ Public Class LoadMajetek
                     If File.Exists(filename) Then
                         File.Delete(filename)
                     End If
-                    Dim objWriter As New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
+                    objWriter = New System.IO.StreamWriter(filename, False, System.Text.Encoding.GetEncoding("UTF-8"))
                     objWriter.WriteLine("ID;Číslo;Název;Datum Zařazení;Cena;Zůstatek")
                     While (dtReader.Read())
                         Dim ID As String = ""
@@ -243,6 +249,10 @@ Public Class LoadMajetek
                 Catch ex As Exception
                     System.Windows.Forms.MessageBox.Show("Nahlášena chyba: " & ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     e.Result = False
+                Finally
+                    ' Also after an error: the file is released and the connection closed.
+                    If objWriter IsNot Nothing Then objWriter.Close()
+                    If conn IsNot Nothing Then conn.Close()
                 End Try
             End If
         Next
