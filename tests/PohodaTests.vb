@@ -129,6 +129,40 @@ Public Class PohodaTests
     End Sub
 
     <Fact>
+    Public Sub NactiAdrSkl_FailedAddressesReported_StoreWithoutTextKeepsNoOldText()
+        Ui.Spust(Sub(slozka)
+                     ' The address agenda can't be read, so that export fails; the stores' export runs after it.
+                     Dim poh = Pohoda("addressBook", "<lAdb:addressbook>", "store", "<lst:store><sto:id>1</sto:id><sto:name>HL</sto:name><sto:text>Hlavní sklad</sto:text></lst:store>" &
+                                      "<lst:store><sto:id>2</sto:id><sto:name>VED</sto:name></lst:store>")
+                     Dim nacti As New NactiAdrSkl, sklady As Object = Nothing, ok As String = Nothing
+                     AddHandler nacti.DejData, Sub(a, s, c, o)
+                                                   sklady = s : ok = o
+                                               End Sub
+                     nacti.i(poh, "12345678", "firma", "admin", "", True, True, False, False)
+                     Ui.Cekej(Function() ok IsNot Nothing)
+                     Assert.Contains("adresy", ok)
+                     Assert.Equal({"2", "VED", ""}, Enumerable.Range(0, 3).Select(Function(r) CStr(sklady(r, 1))))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NactiAdrSkl_NactiCleneniDPH_MissingXmlFolderGivesNote()
+        Ui.Spust(Sub(slozka)
+                     Dim adr As New NactiAdrSkl, dph As New NactiCleneniDPH, adresy As Object = "", ok As String = Nothing, ok2 As String = Nothing
+                     AddHandler adr.DejData, Sub(a, s, c, o)
+                                                 adresy = a : ok = o
+                                             End Sub
+                     AddHandler dph.DejData, Sub(p, o) ok2 = o
+                     adr.i(slozka, "12345678", "firma", "admin", "", True, False, False, False)
+                     dph.Nacti(slozka, "12345678", "firma", "admin", "", False, "issuedInvoice")
+                     Ui.Cekej(Function() ok IsNot Nothing AndAlso ok2 IsNot Nothing)
+                     Assert.Null(adresy)
+                     Assert.Contains("xml", ok)
+                     Assert.Contains("xml", ok2)
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub NactiStrZak_CentresAndContracts()
         Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("centre", "<lst:itemCentre id=""1"" code=""S1"" name=""Výroba""/>",
@@ -143,6 +177,13 @@ Public Class PohodaTests
                      Assert.Equal("", ok)
                      Assert.Equal({"1", "S1", "Výroba"}, Enumerable.Range(0, 3).Select(Function(r) CStr(str(r, 0))))
                      Assert.Equal({"5", "Z01", "Stavba haly"}, Enumerable.Range(0, 3).Select(Function(r) CStr(zak(r, 0))))
+                 End Sub)
+    End Sub
+
+                    nacti.j(poh, "12345678", "firma", "admin", "", False)
+                     Ui.Cekej(Function() ok IsNot Nothing)
+                     Assert.Contains("strediska", ok)
+                     Assert.Equal("5", zak(0, 0))
                  End Sub)
     End Sub
 

@@ -33,6 +33,7 @@ Public Class NactiAdrSkl
         Dim skladyCleneni As Boolean = e.Argument(7)
         Dim mLicence As Boolean = e.Argument(8)
         Dim xmlFile As String = "adresy"
+        chyba = ""
 
         ' With mLicence the file name gets the IC prefix. For example, icUziv "123" gives
         ' "123_adresy".
@@ -75,9 +76,9 @@ Public Class NactiAdrSkl
             ' The Using block has already closed the file, so the request is complete on disk
             ' before it is handed on.
             kontrXml.DejIni(xmlFile, database)
-            ' Each request overwrites chyba, so DejData carries only the message of the last
-            ' request that ran.
-            chyba = kontrXml.VolejPohodu(xmlFile, pathPohoda, name, pass, True)
+            ' Each request adds its message to chyba, so DejData carries the message of every
+            ' request that failed.
+            chyba = (chyba & vbNewLine & kontrXml.VolejPohodu(xmlFile, pathPohoda, name, pass, True)).Trim()
         End If
 
         If sklady = True Then
@@ -114,7 +115,7 @@ Public Class NactiAdrSkl
                 writer.Flush()
             End Using
             kontrXml.DejIni(xmlFile, database)
-            chyba = kontrXml.VolejPohodu(xmlFile, pathPohoda, name, pass, True)
+            chyba = (chyba & vbNewLine & kontrXml.VolejPohodu(xmlFile, pathPohoda, name, pass, True)).Trim()
 
         End If
 
@@ -150,7 +151,7 @@ Public Class NactiAdrSkl
             End Using
 
             kontrXml.DejIni(xmlFile, database)
-            chyba = kontrXml.VolejPohodu(xmlFile, pathPohoda, name, pass, True)
+            chyba = (chyba & vbNewLine & kontrXml.VolejPohodu(xmlFile, pathPohoda, name, pass, True)).Trim()
         End If
 
         ' The flags and IC are passed on so that the completion handler reads back exactly the
@@ -280,7 +281,7 @@ Public Class NactiAdrSkl
                             iName = False
                         Else
                             ' A store is saved only when lst:store ends, using the id, name and
-                            ' text read since the previous store.
+                            ' text read since the previous store; they are cleared for the next one.
                             If reader.NodeType = XmlNodeType.EndElement And reader.Name = "lst:store" Then 'uloz-vse pri konci elementu
                                 ' ReDim Preserve can resize only the last dimension, so fields run
                                 ' along the first index and records along the second.
@@ -289,6 +290,9 @@ Public Class NactiAdrSkl
                                 sklady(1, index) = name
                                 sklady(2, index) = adr
                                 index += 1
+                                id = ""
+                                name = ""
+                                adr = ""
                             End If
                         End If
                     End If
@@ -438,10 +442,14 @@ Public Class NactiAdrSkl
 
     ''' <summary>
     ''' This runs after DoWork has finished every request, so the exported files in the data folder
-    ''' are read only after all calls to VolejPohodu. If DoWork threw, reading e.Result rethrows
-    ''' that error here.
+    ''' are read only after all calls to VolejPohodu. If DoWork threw, DejData carries its message
+    ''' and no data.
     ''' </summary>
     Private Sub BGW2_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BGW2.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            RaiseEvent DejData(Nothing, Nothing, Nothing, e.Error.Message)
+            Return
+        End If
         Dim adresyB As Boolean = e.Result(0)
         Dim sklady As Boolean = e.Result(1)
         Dim skladyCleneni As Boolean = e.Result(2)

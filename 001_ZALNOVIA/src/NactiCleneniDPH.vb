@@ -133,7 +133,11 @@ Public Class NactiCleneniDPH
     End Function
 
     Private Sub BGW2_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BGW2.RunWorkerCompleted
-        ' If DoWork threw, reading e.Result raises that error and DejData is not raised.
+        ' If DoWork threw, DejData carries its message and no data.
+        If e.Error IsNot Nothing Then
+            RaiseEvent DejData(Nothing, e.Error.Message)
+            Return
+        End If
         Dim agenda As String = e.Result(0)
         Dim mlicence As Boolean = e.Result(3)
         Dim ic As String = e.Result(4)
