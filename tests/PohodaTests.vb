@@ -180,7 +180,15 @@ Public Class PohodaTests
                  End Sub)
     End Sub
 
-                    nacti.j(poh, "12345678", "firma", "admin", "", False)
+    <Fact>
+    Public Sub NactiStrZak_FailedCentresReportedWhenContractsLoad()
+        Ui.Spust(Sub(slozka)
+                     Dim poh = Pohoda("centre", "<lst:itemCentre", "contract", "<lCon:contract><con:contractDesc><con:id>5</con:id></con:contractDesc></lCon:contract>")
+                     Dim nacti As New NactiStrZak, zak As Object = Nothing, ok As String = Nothing
+                     AddHandler nacti.DejData, Sub(s, z, o)
+                                                   zak = z : ok = o
+                                               End Sub
+                     nacti.j(poh, "12345678", "firma", "admin", "", False)
                      Ui.Cekej(Function() ok IsNot Nothing)
                      Assert.Contains("strediska", ok)
                      Assert.Equal("5", zak(0, 0))

@@ -106,11 +106,11 @@ Public Class NactiStrZak
             End Using
 
             kontrXml.DejIni(subor, databaze)
-            ' This assigns chyba again, so the text raised to the caller is the outcome of the
-            ' contract step.
-            chyba = kontrXml.VolejPohodu(subor, pathPohoda, name, pass, True)
+            ' The contract step's text is added to the centre step's, so the caller learns of
+            ' either failure.
+            chyba = (chyba + vbNewLine + kontrXml.VolejPohodu(subor, pathPohoda, name, pass, True)).Trim()
         Catch ex As Exception
-            chyba = "Import neproběhl: " + subor + " " + ex.Message
+            chyba = (chyba + vbNewLine + "Import neproběhl: " + subor + " " + ex.Message).Trim()
         End Try
 
         ' The company ID is passed on through the result because the finished handler needs it to
