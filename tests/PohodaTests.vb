@@ -254,6 +254,19 @@ Public Class PohodaTests
     End Sub
 
     <Fact>
+    Public Sub ZalozKarty_FailedStockReadCreatesNothing()
+        Ui.Spust(Sub(slozka)
+                     Dim poh = Pohoda("stock", Karta(1, "A1", "Šroub", "HL", 12))
+                     Dim zal As New ZalozKarty, chyba As String = Nothing
+                     AddHandler zal.EndZalozKarty, Sub(ch) chyba = ch
+                     zal.ZalKarty(poh, "12345678", "jina", "admin", "", "HL", New List(Of DataZasoby) From {New DataZasoby With {.Kod = "A1", .Name = "Šroub"}}, "7", "Prodejní")
+                     Ui.Cekej(Function() chyba IsNot Nothing)
+                     Assert.Contains("dejZasoby", chyba)
+                     Assert.False(File.Exists("xml/zalKarty.xml"))
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ZalohaPohoda_CopiesTheDatabase_WhileProcessesComeAndGo()
         Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("stock", Karta(1, "A1", "Šroub", "HL", 12))

@@ -259,6 +259,11 @@ Public Class ZalozKarty
     End Sub
 
     Private Sub DejZas_EndDejZas(zasoby As List(Of DataZasoby), chyba As String) Handles DejZas.EndDejZas
+        ' A failed read of the existing stock ends here with its text; every card would look missing.
+        If Not chyba = "" Then
+            RaiseEvent EndZalozKarty(chyba)
+            Return
+        End If
         ' From here on, poleZas2 holds only the cards that are still missing.
         poleZas2 = DejNenalezeneKarty(zasoby)
 
