@@ -122,6 +122,8 @@ Public Class FirmyTests
                      File.WriteAllLines(Path.Combine(slozka, "data", "firmy.txt"), {"12345678;Alfa;", "87654321;Beta;DB2"})
                      Assert.Equal({"87654321;DB2"}, New ZALNOVIA.CisFirmyFunkce().Dej_pole_firem(True, "\data\firmy.txt"))
                      Assert.Empty(New ZALNOVIA.CisFirmyFunkce().Dej_pole_firem(False, "\data\firmy.txt"))
+                     ' The file is free again for the company list's next save.
+                     File.AppendAllText(Path.Combine(slozka, "data", "firmy.txt"), "11111111;Gama;DB3")
                  End Sub)
     End Sub
 

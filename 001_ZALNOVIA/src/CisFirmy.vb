@@ -97,6 +97,7 @@ Public Class CisFirmy
             End If
 
         Catch ex As Exception
+            MessageBox.Show("Nahlášena chyba: " & ex.Message, "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -271,6 +272,7 @@ Public Class CisFirmyFunkce
                         End If
                     End If
                 Loop
+                sr.Close()
             End If
         End If
         Return pole
