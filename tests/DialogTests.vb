@@ -55,6 +55,23 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub MessagePJ_OkPredCasem_DalsiBezCasuCekaNaOk()
+        Ui.Spust(Sub(slozka)
+                     Dim m As New ZALNOVIA.MessagePJ, otevreno As Date = Nothing, okKlik = False
+                     Ui.NaDialog = Sub(f) m.BOk.PerformClick()
+                     m.ShowIn("Informace", "První", 2, True)
+                     Ui.NaDialog = Sub(f)
+                                       If otevreno = Nothing Then otevreno = Now
+                                       If (Now - otevreno).TotalSeconds < 3 Then Return
+                                       okKlik = True
+                                       m.BOk.PerformClick()
+                                   End Sub
+                     m.ShowIn("Informace", "Hotovo", 0, True)
+                     Assert.True(okKlik, "closed before OK")
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub MessagePJ_ShowInxAPocetUkazujiPrubeh()
         Ui.Spust(Sub(slozka)
                      Dim m As New ZALNOVIA.MessagePJ

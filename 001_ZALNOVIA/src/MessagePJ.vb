@@ -4,7 +4,8 @@ Public Class MessagePJ
 
     ''' <summary>
     ''' time is in seconds, so 5 gives a 5000 ms timer that closes the dialog. With 0 or less it
-    ''' waits for Ok or the close box. ShowDialog blocks until closed.
+    ''' waits for Ok or the close box. ShowDialog blocks until closed, however it closes, and the
+    ''' timer is stopped then.
     ''' </summary>
     Public Sub ShowIn(ByVal txtHlavicka As String, ByVal txtLabel As String, ByVal time As Integer, ByVal btnOk As Boolean)
         LPocet.Text = ""
@@ -21,6 +22,7 @@ Public Class MessagePJ
             tm.Start()
         End If
         Me.ShowDialog()
+        tm.Stop()
     End Sub
 
     ''' <summary>
