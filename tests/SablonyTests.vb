@@ -46,6 +46,30 @@ Public Class SablonyTests
     End Sub
 
     <Fact>
+    Public Sub Sablona_PrejmenovaniNaJmenoJineSablonyOdmitne()
+        Ui.Spust(Sub(slozka)
+                     Dim okno = SouboryTests.Otevri(slozka)
+                     For Each nazev In {"Sklad", "Ctecka"}
+                         okno.CBSablona.Text = nazev
+                         okno.BSave.PerformClick()
+                     Next
+                     okno.CBSablona.SelectedIndex = 0
+                     Dim pred = Soubor(slozka)
+                     Ui.Zpravy.Clear()
+                     Ui.NaDialog = Sub(f)
+                                       Dim dlg = TryCast(f, ZALNOVIA.SablRename)
+                                       If dlg Is Nothing OrElse dlg.TBNewName.Text = "Ctecka" Then Return
+                                       dlg.TBNewName.Text = "Ctecka"
+                                       dlg.BeginInvoke(New MethodInvoker(AddressOf dlg.BOk.PerformClick))
+                                   End Sub
+                     okno.BRenameSabl.PerformClick()
+                     Assert.Equal({"Chyba: Šablona s tímto názvem již existuje, nelze ji uložit."}, Ui.Zpravy)
+                     Assert.Equal(pred, Soubor(slozka))
+                     Assert.True(okno.Enabled)
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Sablona_BezNazvuSeNeulozi()
         Ui.Spust(Sub(slozka)
                      Dim okno = SouboryTests.Otevri(slozka)

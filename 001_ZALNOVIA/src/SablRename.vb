@@ -41,7 +41,10 @@ Public Class SablRename
             Dim sablona As New SablNast
             If IO.File.Exists(soubor) Then
                 If akce = "renam" Then
-                    If Not TBNewName.Text.Contains(cDost) Then
+                    If TBNewName.Text <> oldName And Not sablona.SablonaNeni(typ, TBNewName.Text) Then
+                        MessageBox.Show("Šablona s tímto názvem již existuje, nelze ji uložit.", "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Me.Close()
+                    ElseIf Not TBNewName.Text.Contains(cDost) Then
                         ' The rest of each line is rebuilt unchanged; only field 1 of the matching
                         ' lines is replaced.
                         Using sr = New IO.StreamReader(soubor)
