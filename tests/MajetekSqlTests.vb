@@ -199,4 +199,16 @@ Public Class MajetekSqlTests
             Assert.Equal({"Chyba zálohy: Nelze provést zálohu. Není sw Pohoda spuštěn?"}, Ui.Zpravy)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Zaloha_NedostupnyServerOdmitne()
+        Dim vysledek As Boolean? = Nothing
+        Ui.Spust(Sub(slozka)
+                     Dim z As New ZALNOVIA.ZalohaPohoda
+                     AddHandler z.DejVysl, Sub(ok) vysledek = ok
+                     z.Zaloha(slozka, "StwPh_12345678_2020", "127.0.0.1,1", "sa", "x", True, False)
+                 End Sub)
+        Assert.False(vysledek)
+        Assert.Equal({"Chyba zálohy: Nelze provést zálohu. Není sw Pohoda spuštěn?"}, Ui.Zpravy)
+    End Sub
 End Class

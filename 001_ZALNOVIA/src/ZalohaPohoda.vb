@@ -63,22 +63,28 @@ Public Class ZalohaPohoda
             End If
 
             sqlConnection = New SqlConnection(sqlConStr)
-            sqlConnection.Open()
+            Try
+                sqlConnection.Open()
 
-            Dim sqlCmd As New SqlCommand
-            sqlCmd.Connection = sqlConnection
-            sqlCmd.CommandText = "SELECT DB_NAME(dbid) AS DBName, COUNT(dbid) AS NumberOfConnections, loginame FROM sys.sysprocesses GROUP BY DB_NAME(dbid), loginame ORDER BY DB_NAME(dbid)"
+                Dim sqlCmd As New SqlCommand
+                sqlCmd.Connection = sqlConnection
+                sqlCmd.CommandText = "SELECT DB_NAME(dbid) AS DBName, COUNT(dbid) AS NumberOfConnections, loginame FROM sys.sysprocesses GROUP BY DB_NAME(dbid), loginame ORDER BY DB_NAME(dbid)"
 
-            Dim sdr As SqlDataReader
-            sdr = sqlCmd.ExecuteReader
-            Do While sdr.Read
-                Dim datab As String = sdr(0).ToString
-                ' Any row naming this database counts as a connection and blocks the backup.
-                If datab = zakDatabase Then
-                    pohodaNeni = False
-                End If
-            Loop
-            sqlConnection.Close()
+                Dim sdr As SqlDataReader
+                sdr = sqlCmd.ExecuteReader
+                Do While sdr.Read
+                    Dim datab As String = sdr(0).ToString
+                    ' Any row naming this database counts as a connection and blocks the backup.
+                    If datab = zakDatabase Then
+                        pohodaNeni = False
+                    End If
+                Loop
+            Catch ex As Exception
+                ' A check that fails (no server, no right to read the view) blocks the backup too.
+                pohodaNeni = False
+            Finally
+                sqlConnection.Close()
+            End Try
 
         End If
         Return pohodaNeni
