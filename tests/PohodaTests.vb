@@ -48,7 +48,7 @@ Public Class PohodaTests
     End Function
 
     <Fact>
-    Public Sub DejZas_CardsOfTheStore_UnknownDatabaseGivesNote()
+    Public Sub DejZas_CardsOfTheStore_UnknownDatabaseOrNoXmlFolderGivesNote()
         Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("stock", Karta(1, "A1", "Šroub", "HL", 12) & Karta(2, "B2", "Matice", "VED", 5))
                      Dim zas As New DejZas, karty As List(Of DataZasoby) = Nothing, chyba As String = Nothing
@@ -65,6 +65,14 @@ Public Class PohodaTests
                      zas.dejZasoby(poh, "12345678", "jina", "admin", "", "", Nothing, Nothing)
                      Ui.Cekej(Function() chyba IsNot Nothing)
                      Assert.Contains("Databáze jina nenalezena.", chyba)
+                     Assert.Empty(karty)
+
+                     ' The request can't be written without the xml folder: the note comes, no crash.
+                     chyba = Nothing
+                     Directory.Delete("xml", True)
+                     zas.dejZasoby(poh, "12345678", "firma", "admin", "", "", Nothing, Nothing)
+                     Ui.Cekej(Function() chyba IsNot Nothing)
+                     Assert.Contains("xml", chyba)
                      Assert.Empty(karty)
                  End Sub)
     End Sub
@@ -88,7 +96,7 @@ Public Class PohodaTests
     End Sub
 
     <Fact>
-    Public Sub DejPohyby_FourKindsFilteredByStoreWithCardAndSupplier()
+    Public Sub DejPohyby_FourKindsFilteredByStoreWithCardAndSupplier_NoDates_NoXmlFolder()
         Ui.Spust(Sub(slozka)
                      Dim poh = Pohoda("vydejka", Doklad("vyd", "vydejka", "HL", 1) & Doklad("vyd", "vydejka", "VED", 9),
                                       "invoice", Doklad("inv", "invoice", "HL", 2), "voucher", Doklad("vch", "voucher", "HL", 3),
@@ -105,6 +113,20 @@ Public Class PohodaTests
                      Assert.Equal("", chyba)
                      Assert.Equal({"1|HL|Šroub|12|Dodavatel s.r.o.", "2|HL|Šroub|12|Dodavatel s.r.o.", "3|HL|Šroub|12|Dodavatel s.r.o.", "4|HL|Šroub|12|Dodavatel s.r.o."},
                                   pohyby.Select(Function(p) String.Join("|", p.Mnozstvi, p.IdsSklad, p.Nazev, p.StavZas, p.NazDod)))
+
+                     ' No dates: no date filter, the same movements.
+                     chyba = Nothing
+                     poh2.dejPohyby(poh, "12345678", "firma", "admin", "", "HL", "VYD;FAV;POK;PRO", 4, Nothing, Nothing, zasoby, adresy)
+                     Ui.Cekej(Function() chyba IsNot Nothing)
+                     Assert.Equal({"", "1", "2", "3", "4"}, {chyba}.Concat(pohyby.Select(Function(p) p.Mnozstvi)))
+
+                     ' The request can't be written without the xml folder: the note comes, no crash.
+                     chyba = Nothing
+                     Directory.Delete("xml", True)
+                     poh2.dejPohyby(poh, "12345678", "firma", "admin", "", "HL", "VYD", 1, Nothing, Nothing, zasoby, adresy)
+                     Ui.Cekej(Function() chyba IsNot Nothing)
+                     Assert.Contains("xml", chyba)
+                     Assert.Empty(pohyby)
                  End Sub)
     End Sub
 

@@ -340,12 +340,16 @@ Public Class DejPohyby
     End Sub
 
     ''' <summary>
-    ''' e.Result rethrows when DoWork threw, so in that case the event is not raised. The progress
+    ''' When DoWork threw, the event carries an empty list and the error's message. The progress
     ''' window is hidden first either way.
     ''' </summary>
     Private Sub BGW2_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs) Handles BGW2.RunWorkerCompleted
         Progress.Hide()
-        RaiseEvent EndDejPohyby(e.Result, chyba)
+        If e.Error IsNot Nothing Then
+            RaiseEvent EndDejPohyby(New List(Of DataPohybu), e.Error.Message)
+        Else
+            RaiseEvent EndDejPohyby(e.Result, chyba)
+        End If
     End Sub
 
     ''' <summary>
@@ -364,11 +368,12 @@ Public Class DejPohyby
         parameters(4) = passUziv
         parameters(5) = sklad
         parameters(6) = typPohybu
-        If IsNothing(datumOd) = False Then
+        ' A date left at its default (Nothing) means no date filter.
+        If datumOd <> Nothing Then
             parameters(7) = cisla.DejDatumPohoda(datumOd)
         Else : parameters(7) = ""
         End If
-        If IsNothing(datumDo) = False Then
+        If datumDo <> Nothing Then
             parameters(8) = cisla.DejDatumPohoda(datumDo)
         Else : parameters(8) = ""
         End If

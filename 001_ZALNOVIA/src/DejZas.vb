@@ -287,7 +287,12 @@ Public Class DejZas
         'zkrytí progressbar
         Progress.Hide()
 
-        RaiseEvent EndDejZas(e.Result, chyba)
+        'the worker threw: an empty list and the error's text
+        If e.Error IsNot Nothing Then
+            RaiseEvent EndDejZas(New List(Of DataZasoby), e.Error.Message)
+        Else
+            RaiseEvent EndDejZas(e.Result, chyba)
+        End If
     End Sub
 
 
