@@ -31,10 +31,16 @@ Public Class LoadFileTests
     End Function
 
     <Fact>
-    Public Sub Typ1_ExcelSheetByName_FromGivenRow()
+    Public Sub Typ1_ExcelSheetByName_FromGivenRow_LeavesOtherSpreadsheets()
         Ui.Spust(Sub(slozka)
+                     ' A spreadsheet the user has open: a process named EXCEL.
+                     Dim excel = Path.Combine(slozka, "EXCEL")
+                     File.Copy("/bin/sleep", excel)
+                     Dim jiny = Process.Start(excel, "60")
                      Dim okno As New Okno
                      okno.Nacti(1, Kniha(slozka), "majetek", 2, "", "", 0, "")
+                     Assert.False(jiny.HasExited)
+                     jiny.Kill()
                      Assert.True(okno.Ok)
                      Assert.Equal({3, 2}, {okno.PocRow, okno.PocCol})
                      Dim p As String(,) = okno.Data
@@ -101,9 +107,17 @@ Public Class LoadFileTests
     End Sub
 
     <Fact>
-    Public Sub MissingFile_ShowsMessage_NotOk()
+    Public Sub UnfinishedXmlOrMissingFile_ShowsMessage_NotOk()
         Ui.Spust(Sub(slozka)
+                     Dim cesta = Path.Combine(slozka, "a.xml")
+                     File.WriteAllText(cesta, "<majetek>" & vbLf & "  <polozka><cislo>DM001</cislo>")
                      Dim okno As New Okno
+                     okno.Nacti(4, cesta, "", 2, "", "", 0, "")
+                     Assert.False(okno.Ok)
+                     Assert.StartsWith(": Nastala chyba: ", Ui.Zpravy.Single())
+                     Ui.Zpravy.Clear()
+
+                     okno = New Okno
                      okno.Nacti(3, Path.Combine(slozka, "chybi.txt"), "", 1, ";", "windows-1250", 0, "")
                      Assert.False(okno.Ok)
                      Assert.Null(okno.Data)

@@ -17,13 +17,14 @@ Public Class LoadFile
     Public Property LVData As Object
 #Region "SubWorkShet"
     ''' <summary>
-    ''' Errors while ending processes are ignored.
+    ''' Ends the processes named EXCEL whose ids are not in pred (those running before the read
+    ''' started). Errors while ending processes are ignored.
     ''' </summary>
-    Private Sub KillExcelProcess()
+    Private Sub KillExcelProcess(ByVal pred As Integer())
         Try
             Dim processes() As Process = Process.GetProcessesByName("EXCEL")
             For Each p As Process In processes
-                p.Kill()
+                If Array.IndexOf(pred, p.Id) < 0 Then p.Kill()
             Next
         Catch ex As Exception
         End Try
@@ -88,8 +89,9 @@ Public Class LoadFile
         Dim pathAndFile As String = e.Argument(0)
         Dim vratList(4) As Object
         ' This stays False when the file is missing, the type is unknown, or Excel could not be
-        ' opened or read.
+        ' opened or read. bezChyby turns False when reading the rows of a type 1 to 3 file fails.
         vratList(2) = False
+        Dim bezChyby As Boolean = True
         Dim posList As Integer = e.Argument(10)
         Dim od As Integer = e.Argument(2)
         Dim ks As New List(Of String)
@@ -101,6 +103,7 @@ Public Class LoadFile
         If System.IO.File.Exists(pathAndFile) Then
             If Not pathAndFile = "" Then
                 If typSou = 1 Then
+                    Dim excelPred As Integer() = Array.ConvertAll(Process.GetProcessesByName("EXCEL"), Function(p) p.Id)
                     Try
                         Dim oExcel As Microsoft.Office.Interop.Excel.Application
                         Dim oBook As Microsoft.Office.Interop.Excel.Workbook
@@ -129,6 +132,7 @@ Public Class LoadFile
                             Next
                         Catch ex As Exception
                             MessageBox.Show("Nahlášena chyba: " + ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            bezChyby = False
                         End Try
                         oBook.Close()
                         oExcel.Quit()
@@ -136,20 +140,21 @@ Public Class LoadFile
                         ' This is the index of the last filled row, not a count. Ten rows read
                         ' give 9, and none gives -1. The same holds for types 2 and 3.
                         vratList(1) = radek - 1
-                        vratList(2) = True
+                        vratList(2) = bezChyby
                         vratList(3) = poccol
                         vratList(4) = Nothing
-                        ' This ends every process named EXCEL, including ones not started here.
-                        KillExcelProcess()
+                        ' This ends only the EXCEL processes started since the read began.
+                        KillExcelProcess(excelPred)
                     Catch ex As Exception
                         MessageBox.Show("Nahlášena chyba: " + ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        KillExcelProcess()
+                        KillExcelProcess(excelPred)
                     End Try
                 End If
                 '=====================================================================================
                 If typSou = 2 Then
+                    Dim stream As FileStream = Nothing
                     Try
-                        Dim stream As FileStream = File.Open(pathAndFile, FileMode.Open, FileAccess.Read)
+                        stream = File.Open(pathAndFile, FileMode.Open, FileAccess.Read)
                         Dim excelReader As ExcelDataReader.IExcelDataReader
                         If Path.GetExtension(pathAndFile) = ".xls" Then
                             excelReader = ExcelDataReader.ExcelReaderFactory.CreateBinaryReader(stream)
@@ -210,16 +215,18 @@ Public Class LoadFile
 
                         Catch ex As Exception
                             MessageBox.Show("Nastala chyba: " + ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            bezChyby = False
                         End Try
                         vratList(0) = p
                         vratList(1) = radek - 1
-                        vratList(2) = True
+                        vratList(2) = bezChyby
                         vratList(3) = pocetC
                         vratList(4) = dataT
                         excelReader.Close()
 
                     Catch ex As Exception
                         MessageBox.Show("Nahlášena chyba:" + ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        If stream IsNot Nothing Then stream.Close()
                     End Try
                 End If
                 '=/==================================================================================
@@ -303,15 +310,17 @@ Public Class LoadFile
                                 End While
                             Catch ex As Exception
                                 MessageBox.Show("Nastala chyba: " + ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                bezChyby = False
                             End Try
                         End Using
                     Catch ex As Exception
                         MessageBox.Show("Nastala chyba: " + ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        bezChyby = False
                     End Try
 
                     vratList(0) = t
                     vratList(1) = radek - 1
-                    vratList(2) = True
+                    vratList(2) = bezChyby
                     vratList(3) = pocetSloupcu
                     vratList(4) = Nothing
                 End If
@@ -435,6 +444,13 @@ Public Class LoadFile
     End Sub
     Private Sub BGW1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BGW1.RunWorkerCompleted
 
+        ' When DoWork threw, its error is shown and DejData gets no data and OK False, as for a
+        ' missing file.
+        If e.Error IsNot Nothing Then
+            MessageBox.Show("Nastala chyba: " + e.Error.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            RaiseEvent DejData(Nothing, 0, 0, False, Nothing)
+            Return
+        End If
         ' The result indices are not in event order: index 3 is the column count and index 2 the
         ' OK flag. Nothing in an Integer slot arrives as 0.
         RaiseEvent DejData(e.Result(0), e.Result(1), e.Result(3), e.Result(2), e.Result(4))
