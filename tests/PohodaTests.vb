@@ -168,19 +168,22 @@ Public Class PohodaTests
     End Sub
 
     <Fact>
-    Public Sub NactiAdrSkl_NactiCleneniDPH_MissingXmlFolderGivesNote()
+    Public Sub NactiAdrSkl_NactiCleneniDPH_NactiPredkontace_MissingXmlFolderGivesNote()
         Ui.Spust(Sub(slozka)
-                     Dim adr As New NactiAdrSkl, dph As New NactiCleneniDPH, adresy As Object = "", ok As String = Nothing, ok2 As String = Nothing
+                     Dim adr As New NactiAdrSkl, dph As New NactiCleneniDPH, pred As New NactiPredkontace, adresy As Object = "", ok As String = Nothing, ok2 As String = Nothing, ok3 As String = Nothing
                      AddHandler adr.DejData, Sub(a, s, c, o)
                                                  adresy = a : ok = o
                                              End Sub
                      AddHandler dph.DejData, Sub(p, o) ok2 = o
+                     AddHandler pred.DejData, Sub(p, o) ok3 = o
                      adr.i(slozka, "12345678", "firma", "admin", "", True, False, False, False)
                      dph.Nacti(slozka, "12345678", "firma", "admin", "", False, "issuedInvoice")
-                     Ui.Cekej(Function() ok IsNot Nothing AndAlso ok2 IsNot Nothing)
+                     pred.DejPredkontace(slozka, "12345678", "firma", "admin", "", False, "issuedInvoice")
+                     Ui.Cekej(Function() ok IsNot Nothing AndAlso ok2 IsNot Nothing AndAlso ok3 IsNot Nothing)
                      Assert.Null(adresy)
                      Assert.Contains("xml", ok)
                      Assert.Contains("xml", ok2)
+                     Assert.Contains("xml", ok3)
                  End Sub)
     End Sub
 

@@ -130,9 +130,13 @@ Public Class NactiPredkontace
     End Function
     ''' <summary>
     ''' This runs on the thread that started the worker, so DejData reaches the caller there
-    ''' together with chyba set in DoWork.
+    ''' together with chyba set in DoWork. If DoWork threw, DejData carries its message and no data.
     ''' </summary>
     Private Sub BGW2_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BGW2.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            RaiseEvent DejData(Nothing, e.Error.Message)
+            Return
+        End If
         Dim agenda As String = e.Result(0)
         Dim mLicence As Boolean = e.Result(3)
         Dim icZak As String = e.Result(4)
