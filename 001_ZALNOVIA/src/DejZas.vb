@@ -33,20 +33,20 @@ Public Class DejZas
             Dim IdDod As String = ""
 
 
-            Dim bId, bKod, bEan, bTyp, bName, bObjDod, bSklad, bObjNazev As Boolean
-            Dim bStock, bStorage, bMnoz, jeoh As Boolean
+            Dim bId, bKod, bEan, bTyp, bName, bDodavatel, bSklad, bIdDod As Boolean
+            Dim bMnoz, bStorage, bObjNazev, bStockHeader As Boolean
             bId = False
             bKod = False
             bEan = False
             bTyp = False
             bName = False
-            bObjDod = False
+            bDodavatel = False
             bSklad = False
-            bObjNazev = False
-            bStock = False
-            bStorage = False
+            bIdDod = False
             bMnoz = False
-            jeoh = False
+            bStorage = False
+            bObjNazev = False
+            bStockHeader = False
 
 
             Using reader As XmlReader = XmlReader.Create(sFileName)
@@ -61,42 +61,42 @@ Public Class DejZas
                         If bName = True Then Name = reader.Value
                         If bTyp = True Then Typ = reader.Value
                         If bSklad = True Then Sklad = reader.Value
-                        If bMnoz = True Then ObjNazev = reader.Value
-                        If bStock = True Then Mnoz = reader.Value
-                        If bObjNazev = True Then IdDod = reader.Value
+                        If bObjNazev = True Then ObjNazev = reader.Value
+                        If bMnoz = True Then Mnoz = reader.Value
+                        If bIdDod = True Then IdDod = reader.Value
                     End If
 
                     'ELEMENTY
                     If reader.NodeType = XmlNodeType.Element Then
                         'STK-ID
-                        If jeoh And reader.Name = "stk:id" Then bId = True
+                        If bStockHeader And reader.Name = "stk:id" Then bId = True
                         'STK-CODE
-                        If jeoh And reader.Name = "stk:code" Then bKod = True
+                        If bStockHeader And reader.Name = "stk:code" Then bKod = True
                         'STK-EAN
-                        If jeoh And reader.Name = "stk:EAN" Then bEan = True
+                        If bStockHeader And reader.Name = "stk:EAN" Then bEan = True
                         'STK-stockType
-                        If jeoh And reader.Name = "stk:stockType" Then bTyp = True
+                        If bStockHeader And reader.Name = "stk:stockType" Then bTyp = True
 
                         'STK-name
-                        If jeoh And reader.Name = "stk:name" Then bName = True
+                        If bStockHeader And reader.Name = "stk:name" Then bName = True
 
                         'STK-storage
-                        If jeoh And reader.Name = "stk:storage" Then bStorage = True
+                        If bStockHeader And reader.Name = "stk:storage" Then bStorage = True
                         'TYP-ids
-                        If jeoh And bStorage And reader.Name = "typ:ids" Then bSklad = True
+                        If bStockHeader And bStorage And reader.Name = "typ:ids" Then bSklad = True
 
                         'STK-supplier = dodavatel
-                        If jeoh And reader.Name = "stk:supplier" Then bObjDod = True
+                        If bStockHeader And reader.Name = "stk:supplier" Then bDodavatel = True
                         'TYP-id
-                        If jeoh And bObjDod And reader.Name = "typ:id" Then bObjNazev = True
+                        If bStockHeader And bDodavatel And reader.Name = "typ:id" Then bIdDod = True
 
                         'STK-orderName
-                        If jeoh And reader.Name = "stk:orderName" Then bMnoz = True
+                        If bStockHeader And reader.Name = "stk:orderName" Then bObjNazev = True
                         'STK-count
-                        If jeoh And reader.Name = "stk:count" Then bStock = True
+                        If bStockHeader And reader.Name = "stk:count" Then bMnoz = True
 
                         'STK-stockHeader
-                        If reader.Name = "stk:stockHeader" Then jeoh = True
+                        If reader.Name = "stk:stockHeader" Then bStockHeader = True
                     End If
 
                     'ELEMENTY KONEC
@@ -116,33 +116,33 @@ Public Class DejZas
                         'STK-storage
                         If reader.Name = "stk:storage" Then bStorage = False
                         'TYP-id
-                        If reader.Name = "typ:id" And bObjDod Then bObjNazev = False
+                        If reader.Name = "typ:id" And bDodavatel Then bIdDod = False
                         'TYP-dodavatel
-                        If reader.Name = "stk:supplier" Then bObjDod = False
+                        If reader.Name = "stk:supplier" Then bDodavatel = False
                         'STK-orderName
-                        If reader.Name = "stk:orderName" Then bMnoz = False
+                        If reader.Name = "stk:orderName" Then bObjNazev = False
                         'STK-count
-                        If reader.Name = "stk:count" Then bStock = False
+                        If reader.Name = "stk:count" Then bMnoz = False
 
                         'stock header
                         If reader.Name = "stk:stockHeader" Then
                             'definování objektu
-                            jeoh = False
-                            Dim znacka As New DataZasoby
+                            bStockHeader = False
+                            Dim zasoba As New DataZasoby
 
                             'naplnění objektu
-                            znacka.Id = Id
-                            znacka.Kod = Kod
-                            znacka.Ean = Ean
-                            znacka.Typ = Typ
-                            znacka.Name = Name
-                            znacka.Sklad = Sklad
-                            znacka.ObjNazev = ObjNazev
-                            znacka.Mnozstvi = Mnoz
-                            znacka.IdDod = IdDod
+                            zasoba.Id = Id
+                            zasoba.Kod = Kod
+                            zasoba.Ean = Ean
+                            zasoba.Typ = Typ
+                            zasoba.Name = Name
+                            zasoba.Sklad = Sklad
+                            zasoba.ObjNazev = ObjNazev
+                            zasoba.Mnozstvi = Mnoz
+                            zasoba.IdDod = IdDod
 
                             'přidání do pole
-                            poleZas.Add(znacka)
+                            poleZas.Add(zasoba)
 
                             pocetZas = pocetZas + 1
 
@@ -176,7 +176,7 @@ Public Class DejZas
         Dim ean As String() = DejPole(e.Argument(7))
 
         Dim xlName = "dejZasoby"
-        Dim xlVbn = False
+        Dim doData = False
 
         'nastavení / začátek tvoření souboru
         sett.Indent = True
@@ -213,7 +213,7 @@ Public Class DejZas
                     writer.WriteStartElement("lStk", "requestStock", Nothing)
                     writer.WriteStartElement("ftr", "filter", Nothing)
                     writer.WriteStartElement("ftr", "code", Nothing)
-                    writer.WriteValue(CStr(kod(i)))
+                    writer.WriteValue(kod(i))
                     writer.WriteEndElement()
                     If Not sklad = "" Then
                         writer.WriteStartElement("ftr", "store", Nothing)
@@ -231,7 +231,7 @@ Public Class DejZas
                     writer.WriteStartElement("lStk", "requestStock", Nothing)
                     writer.WriteStartElement("ftr", "filter", Nothing)
                     writer.WriteStartElement("ftr", "EAN", Nothing)
-                    writer.WriteValue(CStr(ean(i)))
+                    writer.WriteValue(ean(i))
                     writer.WriteEndElement()
                     If Not sklad = "" Then
                         writer.WriteStartElement("ftr", "store", Nothing)
@@ -267,7 +267,7 @@ Public Class DejZas
             writer.Close()
         End Using
         kontrXml.DejIni(xlName, database)
-        chyba = kontrXml.VolejPohodu(xlName, pathPohoda, nameUziv, passUziv, xlVbn)
+        chyba = kontrXml.VolejPohodu(xlName, pathPohoda, nameUziv, passUziv, doData)
 
         'vrací pole
         e.Result = DejPoleZasob(xlName)
