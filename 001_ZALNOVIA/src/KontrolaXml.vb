@@ -7,8 +7,8 @@ Public Class KontrolaXml
     ''' Returns an empty string when no error is found, or a fixed message when the file does not
     ''' exist.
     ''' </summary>
-    Function c(ByVal soubor As String) As String
-        Dim o As String = ""
+    Function DejChybu(ByVal soubor As String) As String
+        Dim chyba As String = ""
 
         ' A finished ".tmp" copy replaces the final file. Rename fails if the target already
         ' exists, so that file is deleted first.
@@ -18,27 +18,27 @@ Public Class KontrolaXml
         End If
         If System.IO.File.Exists(soubor) Then
 
-            Using throttle As XmlReader = XmlReader.Create(soubor)
-                While throttle.Read()
+            Using reader As XmlReader = XmlReader.Create(soubor)
+                While reader.Read()
                     ' The loop does not stop at the first error, so a later item's note overwrites
                     ' an earlier one.
-                    If throttle.NodeType = XmlNodeType.Element And throttle.Name = "rsp:responsePack" Then
-                        If throttle.GetAttribute("state") = "error" Then
-                            o = throttle.GetAttribute("note")
+                    If reader.NodeType = XmlNodeType.Element And reader.Name = "rsp:responsePack" Then
+                        If reader.GetAttribute("state") = "error" Then
+                            chyba = reader.GetAttribute("note")
                         End If
                     End If
-                    If throttle.NodeType = XmlNodeType.Element And throttle.Name = "rsp:responsePackItem" Then
-                        If throttle.GetAttribute("state") = "error" Then
-                            o = throttle.GetAttribute("note")
+                    If reader.NodeType = XmlNodeType.Element And reader.Name = "rsp:responsePackItem" Then
+                        If reader.GetAttribute("state") = "error" Then
+                            chyba = reader.GetAttribute("note")
                         End If
                     End If
                 End While
             End Using
 
         Else
-            o = "Xml soubor nenalezen."
+            chyba = "Xml soubor nenalezen."
         End If
-        Return o
+        Return chyba
     End Function
 
     ''' <summary>
@@ -85,9 +85,9 @@ Public Class KontrolaXml
             Dim kontrola As New KontrolaXml
             Dim re As String = ""
             If doData Then
-                re = kontrola.c(Directory.GetCurrentDirectory & "\data\" & xlName & ".xml")
+                re = kontrola.DejChybu(Directory.GetCurrentDirectory & "\data\" & xlName & ".xml")
             Else
-                re = kontrola.c(Directory.GetCurrentDirectory & "\xml\response\" & xlName & ".xml")
+                re = kontrola.DejChybu(Directory.GetCurrentDirectory & "\xml\response\" & xlName & ".xml")
             End If
 
             If re <> "" Then vysledek = "Import neproběhl: " & xlName & vbNewLine & re
