@@ -141,7 +141,7 @@ Public Class PohodaTests
                      AddHandler nacti.DejData, Sub(a, s, c, o)
                                                    adresy = a : sklady = s : cleneni = c : ok = o
                                                End Sub
-                     nacti.i(poh, "12345678", "firma", "admin", "", True, True, True, False)
+                     nacti.Nacti(poh, "12345678", "firma", "admin", "", True, True, True, False)
                      Ui.Cekej(Function() ok IsNot Nothing)
                      Assert.Equal("", ok)
                      Assert.Equal({"7", "Dodavatel s.r.o.", "Jan Novák", "12345678", "Hlavní 1", "Brno"}, Enumerable.Range(0, 6).Select(Function(r) CStr(adresy(r, 0))))
@@ -160,7 +160,7 @@ Public Class PohodaTests
                      AddHandler nacti.DejData, Sub(a, s, c, o)
                                                    sklady = s : ok = o
                                                End Sub
-                     nacti.i(poh, "12345678", "firma", "admin", "", True, True, False, False)
+                     nacti.Nacti(poh, "12345678", "firma", "admin", "", True, True, False, False)
                      Ui.Cekej(Function() ok IsNot Nothing)
                      Assert.Contains("adresy", ok)
                      Assert.Equal({"2", "VED", ""}, Enumerable.Range(0, 3).Select(Function(r) CStr(sklady(r, 1))))
@@ -176,7 +176,7 @@ Public Class PohodaTests
                                              End Sub
                      AddHandler dph.DejData, Sub(p, o) ok2 = o
                      AddHandler pred.DejData, Sub(p, o) ok3 = o
-                     adr.i(slozka, "12345678", "firma", "admin", "", True, False, False, False)
+                     adr.Nacti(slozka, "12345678", "firma", "admin", "", True, False, False, False)
                      dph.Nacti(slozka, "12345678", "firma", "admin", "", False, "issuedInvoice")
                      pred.DejPredkontace(slozka, "12345678", "firma", "admin", "", False, "issuedInvoice")
                      Ui.Cekej(Function() ok IsNot Nothing AndAlso ok2 IsNot Nothing AndAlso ok3 IsNot Nothing)
@@ -197,7 +197,7 @@ Public Class PohodaTests
                      AddHandler nacti.DejData, Sub(s, z, o)
                                                    str = s : zak = z : ok = o
                                                End Sub
-                     nacti.j(poh, "12345678", "firma", "admin", "", False)
+                     nacti.Nacti(poh, "12345678", "firma", "admin", "", False)
                      Ui.Cekej(Function() ok IsNot Nothing)
                      Assert.Equal("", ok)
                      Assert.Equal({"1", "S1", "Výroba"}, Enumerable.Range(0, 3).Select(Function(r) CStr(str(r, 0))))
@@ -213,7 +213,7 @@ Public Class PohodaTests
                      AddHandler nacti.DejData, Sub(s, z, o)
                                                    zak = z : ok = o
                                                End Sub
-                     nacti.j(poh, "12345678", "firma", "admin", "", False)
+                     nacti.Nacti(poh, "12345678", "firma", "admin", "", False)
                      Ui.Cekej(Function() ok IsNot Nothing)
                      Assert.Contains("strediska", ok)
                      Assert.Equal("5", zak(0, 0))

@@ -170,25 +170,24 @@ Public Class NactiAdrSkl
         soubor &= "cleneni.xml"
         If File.Exists(soubor) Then
             Using reader As XmlReader = XmlReader.Create(soubor)
-                Dim platnyXml As New ListViewItem
                 Dim cleneniStr As String = ""
-                Dim routinesLen As Integer = 0
-                Dim createdId As Integer = 0
+                Dim uroven As Integer = 0
+                Dim idCleneni As Integer = 0
                 Dim index As Integer = 0
                 While reader.Read
                     If reader.NodeType = XmlNodeType.Element Then
                         ' Builds the full path of each storage from nested codes. A code under one
                         ' subStorages level gives "A/B", and one under two levels gives "A/B/C".
                         If reader.Name = "lst:itemStorage" Then
-                            createdId = reader.GetAttribute("id")
-                            If routinesLen = 0 Then
+                            idCleneni = reader.GetAttribute("id")
+                            If uroven = 0 Then
                                 cleneniStr = reader.GetAttribute("code")
                             Else
                                 cleneniStr &= reader.GetAttribute("code")
                             End If
                             ' Only items whose id is above zero are listed. Their ancestors still
                             ' contribute their codes to the path.
-                            If createdId > 0 Then
+                            If idCleneni > 0 Then
                                 ReDim Preserve cleneni(index)
                                 cleneni(index) = cleneniStr
                                 index += 1
@@ -201,7 +200,7 @@ Public Class NactiAdrSkl
                         End If
                         If reader.Name = "lst:subStorages" Then
                             cleneniStr &= "/"
-                            routinesLen += 1
+                            uroven += 1
                         End If
                     ElseIf reader.NodeType = XmlNodeType.EndElement Then
                         If reader.Name = "lst:itemStorage" Then
@@ -220,7 +219,7 @@ Public Class NactiAdrSkl
                             ' Removes the "/" added when subStorages began. For example, "A/" goes
                             ' back to "A", and the end of item A then clears it to "".
                             cleneniStr = cleneniStr.Substring(0, cleneniStr.Length - 1) 'odstran posledni adresar
-                            routinesLen -= 1
+                            uroven -= 1
                         End If
                     End If
                 End While
@@ -478,7 +477,7 @@ Public Class NactiAdrSkl
         RaiseEvent DejData(adresy, skladyD, cleneniD, chyba)
     End Sub
 
-    Public Sub i(ByVal pathPohoda As String, ByVal icZak As String, ByVal database As String, ByVal nameUziv As String, ByVal passUziv As String, ByVal adresy As Boolean, ByVal sklady As Boolean, ByVal skladyCleneni As Boolean, ByVal mLicence As Boolean)
+    Public Sub Nacti(ByVal pathPohoda As String, ByVal icZak As String, ByVal database As String, ByVal nameUziv As String, ByVal passUziv As String, ByVal adresy As Boolean, ByVal sklady As Boolean, ByVal skladyCleneni As Boolean, ByVal mLicence As Boolean)
         ' With an empty path nothing is started and DejData is never raised.
         If pathPohoda = "" Then
             Return

@@ -19,7 +19,7 @@ Public Class NactiStrZak
     End Function
 
     ''' <summary>
-    ''' Runs on the worker thread. The order of arguments is fixed by j: path, company ID, database,
+    ''' Runs on the worker thread. The order of arguments is fixed by Nacti: path, company ID, database,
     ''' user name, password, licence flag.
     ''' </summary>
     Private Sub BGW2_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BGW2.DoWork
@@ -29,8 +29,8 @@ Public Class NactiStrZak
         Dim databaze As String = e.Argument(2)
         Dim name As String = e.Argument(3)
         Dim pass As String = e.Argument(4)
-        ' The flag arrives as the text "True" or "False" because j packs everything into a String
-        ' array. It converts back to Boolean where it is tested at 36 and read at 206.
+        ' The flag arrives as the text "True" or "False" because Nacti packs everything into a String
+        ' array. It converts back to Boolean where it is tested.
         Dim mLicence As String = e.Argument(5)
         Dim subor As String = "strediska"
 
@@ -43,12 +43,12 @@ Public Class NactiStrZak
         settingsStr.Indent = True
         Try
             ' The Using block closes the request file before the accounting system is asked to
-            ' process it at 61.
+            ' process it.
             Using writerStr As XmlWriter = XmlWriter.Create(Directory.GetCurrentDirectory + "\xml\" + subor + ".xml", settingsStr)
                 writerStr.WriteStartDocument()
                 writerStr.WriteStartElement("dat", "dataPack", "http://www.stormware.cz/schema/version_2/data.xsd")
-                ' The lst prefix is declared here, before any element uses it. Elements at 51 and
-                ' 54 pass Nothing as their namespace and resolve the prefix from what is already
+                ' The lst prefix is declared here, before any element uses it. The elements
+                ' below pass Nothing as their namespace and resolve the prefix from what is already
                 ' in scope.
                 writerStr.WriteAttributeString("xmlns", "lst", Nothing, "http://www.stormware.cz/schema/version_2/list.xsd")
                 writerStr.WriteAttributeString("note", "Export Středisek")
@@ -162,8 +162,8 @@ Public Class NactiStrZak
                 Dim bnumberRequested As Boolean = False
                 Dim bid As Boolean = False
                 Dim btext As Boolean = False
-                Dim cislo As String = ""
-                Dim kratkePopis As String = ""
+                Dim idZak As String = ""
+                Dim cisloZak As String = ""
                 Dim popis As String = ""
                 While reader.Read()
                     If reader.NodeType = XmlNodeType.Element Then
@@ -174,7 +174,7 @@ Public Class NactiStrZak
                             bcontractDesc = True
                         End If
 
-                        ' Only an id inside contractDesc is taken as the contract number.
+                        ' Only an id inside contractDesc is taken as the contract id.
                         If reader.Name = "con:id" And bcontractDesc Then
                             bid = True
                         End If
@@ -188,13 +188,13 @@ Public Class NactiStrZak
                         End If
 
                     ElseIf reader.NodeType = XmlNodeType.Text And bcontractDesc And bid Then
-                        cislo = reader.Value
+                        idZak = reader.Value
                         ' Clearing bcontractDesc does not stop the row, because the end-element
                         ' branch checks only the element name.
                         bcontractDesc = False
                         bid = False
                     ElseIf reader.NodeType = XmlNodeType.Text And bnumberRequested Then
-                        kratkePopis = reader.Value
+                        cisloZak = reader.Value
                         bnumber = False
                         bnumberRequested = False
                     ElseIf reader.NodeType = XmlNodeType.Text And btext Then
@@ -203,12 +203,12 @@ Public Class NactiStrZak
 
                     ElseIf reader.NodeType = XmlNodeType.EndElement And reader.Name = "con:contractDesc" Then
                         ReDim Preserve zakazky(2, nZaz)
-                        zakazky(0, nZaz) = cislo
-                        zakazky(1, nZaz) = kratkePopis
+                        zakazky(0, nZaz) = idZak
+                        zakazky(1, nZaz) = cisloZak
                         zakazky(2, nZaz) = popis
                         nZaz += 1
-                        cislo = ""
-                        kratkePopis = ""
+                        idZak = ""
+                        cisloZak = ""
                         popis = ""
                         bnumber = False
                         bcontractDesc = False
@@ -226,13 +226,13 @@ Public Class NactiStrZak
         Dim mLicence As Boolean = e.Result(0)
         Dim ic As String = e.Result(1)
         ' DejIc gives "" without the licence, so the unprefixed file names are read, matching the
-        ' names used at 36 and 68.
+        ' names of the requests in BGW2_DoWork.
         Dim strediska = NactiStrediska(DejIc(mLicence, ic))
         Dim zakazky = NactiZak(DejIc(mLicence, ic))
         RaiseEvent DejData(strediska, zakazky, chyba)
     End Sub
 
-    Sub j(ByVal pathPohoda As String,
+    Sub Nacti(ByVal pathPohoda As String,
           ByVal icZak As String,
           ByVal database As String,
           ByVal nameUziv As String,
