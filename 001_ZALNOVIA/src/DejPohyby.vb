@@ -21,8 +21,6 @@ Public Class DejPohyby
     ''' no match keep their values. The same list is changed and returned.
     ''' </summary>
     Private Function doplnZKarty(ByVal pohyby As List(Of DataPohybu), ByVal zasoby As List(Of DataZasoby), ByVal adresy As Object) As List(Of DataPohybu)
-        Dim zkratka As String = "dejZasoby"
-        Dim chybaName As String = System.IO.Directory.GetCurrentDirectory() & "\xml\response\" & zkratka & ".xml"
         Dim i, j As Integer
 
         For i = 0 To pohyby.Count - 1
@@ -71,10 +69,10 @@ Public Class DejPohyby
 
             ' File name is prefix plus type code, e.g. "dejPohyby" and "VYD" give
             ' "\xml\response\dejPohybyVYD.xml", relative to the current directory.
-            Dim xmlNnfoPoh As String = System.IO.Directory.GetCurrentDirectory() & "\xml\response\" & xlname & pohyb(typ) & ".xml"
+            Dim souborPohybu As String = System.IO.Directory.GetCurrentDirectory() & "\xml\response\" & xlname & pohyb(typ) & ".xml"
             ' A missing file sets chyba but the other types are still read. A later missing file
             ' replaces the message.
-            If File.Exists(xmlNnfoPoh) Then
+            If File.Exists(souborPohybu) Then
                 Dim idSklad As String = ""
                 Dim idsSklad As String = ""
                 Dim id As String = ""
@@ -91,7 +89,7 @@ Public Class DejPohyby
                 Dim vraciId As Boolean = False
                 Dim vraciIds As Boolean = False
                 Dim vraciText As Boolean = False
-                Using reader As XmlReader = XmlReader.Create(xmlNnfoPoh)
+                Using reader As XmlReader = XmlReader.Create(souborPohybu)
                     While reader.Read()
                         ' Text is assigned by whichever flags earlier start tags set, so a flag
                         ' must be cleared at its end tag or later text would overwrite the
@@ -238,10 +236,9 @@ Public Class DejPohyby
         Dim adresy As Object = e.Argument(10)
         Dim pocPohybu As Object = e.Argument(11)
         Dim zkratka As String = "dejPohyby"
-        Dim chybaClencek As Boolean = False
         xDecSettings.Indent = True
         Dim pohybArr As Object = typPohybu.Split(";")
-        For j As Object = 0 To pocPohybu - 1
+        For j As Integer = 0 To pocPohybu - 1
             Dim typVyd As Boolean = pohybArr(j) = "VYD"
             Dim typFav As Boolean = pohybArr(j) = "FAV"
             Dim typPok As Boolean = pohybArr(j) = "POK"

@@ -143,8 +143,7 @@ Public Class NactiCleneniDPH
         Dim ic As String = e.Result(4)
 
 
-        Dim pole As Object = Nothing
-        pole = Nacti(DejIc(mlicence, ic), agenda)
+        Dim pole As Object = Nacti(DejIc(mlicence, ic), agenda)
 
         ' Raised on the thread that called RunWorkerAsync when it has a UI context, so handlers
         ' may update controls.

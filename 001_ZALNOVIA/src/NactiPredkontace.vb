@@ -31,30 +31,30 @@ Public Class NactiPredkontace
         ' With a licence the request file gets an "ic_" prefix. DejIc gives the same rule when
         ' the answer is read back.
         If mLicence Then file = icZak & "_" & file
-        Dim pH As New XmlWriterSettings
-        pH.Indent = True
-        Using pHW As XmlWriter = XmlWriter.Create(Directory.GetCurrentDirectory() & "\xml\" & file & ".xml", pH)
-            pHW.WriteStartDocument()
-            pHW.WriteStartElement("dat", "dataPack", "http://www.stormware.cz/schema/version_2/data.xsd")
+        Dim settings As New XmlWriterSettings
+        settings.Indent = True
+        Using writer As XmlWriter = XmlWriter.Create(Directory.GetCurrentDirectory() & "\xml\" & file & ".xml", settings)
+            writer.WriteStartDocument()
+            writer.WriteStartElement("dat", "dataPack", "http://www.stormware.cz/schema/version_2/data.xsd")
             ' Declaring lst on the root lets later elements pass Nothing as namespace and
             ' still resolve the prefix.
-            pHW.WriteAttributeString("xmlns", "lst", Nothing, "http://www.stormware.cz/schema/version_2/list.xsd")
-            pHW.WriteAttributeString("note", "Žádost o předkontace")
-            pHW.WriteAttributeString("version", "2.0")
-            pHW.WriteAttributeString("application", Application.ProductName)
-            pHW.WriteAttributeString("ico", icZak)
-            pHW.WriteAttributeString("id", "P001")
+            writer.WriteAttributeString("xmlns", "lst", Nothing, "http://www.stormware.cz/schema/version_2/list.xsd")
+            writer.WriteAttributeString("note", "Žádost o předkontace")
+            writer.WriteAttributeString("version", "2.0")
+            writer.WriteAttributeString("application", Application.ProductName)
+            writer.WriteAttributeString("ico", icZak)
+            writer.WriteAttributeString("id", "P001")
 
-            pHW.WriteStartElement("dat", "dataPackItem", Nothing)
-            pHW.WriteAttributeString("id", "001")
-            pHW.WriteAttributeString("version", "2.0")
+            writer.WriteStartElement("dat", "dataPackItem", Nothing)
+            writer.WriteAttributeString("id", "001")
+            writer.WriteAttributeString("version", "2.0")
 
-            pHW.WriteStartElement("lst", "listAccountingDoubleEntryRequest", Nothing)
-            pHW.WriteAttributeString("version", "1.1")
-            pHW.WriteEndElement() 'listAccountingDoubleEntry
-            pHW.WriteEndElement() 'dataPackItem
-            pHW.WriteEndDocument()
-            pHW.Flush()
+            writer.WriteStartElement("lst", "listAccountingDoubleEntryRequest", Nothing)
+            writer.WriteAttributeString("version", "1.1")
+            writer.WriteEndElement() 'listAccountingDoubleEntry
+            writer.WriteEndElement() 'dataPackItem
+            writer.WriteEndDocument()
+            writer.Flush()
         End Using
 
         ' The request file is closed by the end of the Using block before the accounting
@@ -78,7 +78,7 @@ Public Class NactiPredkontace
         If (Not icZak.Equals("")) Then cesta &= icZak & "_"
         cesta &= "predkontace.xml"
         If (File.Exists(cesta)) Then
-            Using DejT As XmlReader = XmlReader.Create(cesta)
+            Using reader As XmlReader = XmlReader.Create(cesta)
                 Dim pomID As String = ""
                 Dim pomCode As String = ""
                 Dim pomAccounting As String = ""
@@ -86,20 +86,20 @@ Public Class NactiPredkontace
                 Dim pomCredit As String = ""
                 Dim pomAgenda As String = ""
                 Dim predkontaceCitac As Integer = 0
-                While DejT.Read()
-                    If DejT.NodeType = XmlNodeType.Element Then
+                While reader.Read()
+                    If reader.NodeType = XmlNodeType.Element Then
                         ' Matching uses the prefixed name, so the answer must use the lst
                         ' prefix.
-                        If DejT.Name = "lst:itemAccounting" Then
-                            pomID = DejT.GetAttribute("id")
-                            pomCode = DejT.GetAttribute("code")
-                            pomAccounting = DejT.GetAttribute("accounting")
-                            pomDebit = DejT.GetAttribute("debit")
-                            pomCredit = DejT.GetAttribute("credit")
-                            pomAgenda = DejT.GetAttribute("agenda")
+                        If reader.Name = "lst:itemAccounting" Then
+                            pomID = reader.GetAttribute("id")
+                            pomCode = reader.GetAttribute("code")
+                            pomAccounting = reader.GetAttribute("accounting")
+                            pomDebit = reader.GetAttribute("debit")
+                            pomCredit = reader.GetAttribute("credit")
+                            pomAgenda = reader.GetAttribute("agenda")
                         End If
-                    ElseIf DejT.NodeType = XmlNodeType.EndElement Then
-                        If DejT.Name = "lst:itemAccounting" Then
+                    ElseIf reader.NodeType = XmlNodeType.EndElement Then
+                        If reader.Name = "lst:itemAccounting" Then
                             If pomAgenda.Equals(agenda) Then
                                 ' ReDim Preserve can only grow the last dimension, so each
                                 ' template is a column: row 0 is id through row 5 agenda.
@@ -141,10 +141,9 @@ Public Class NactiPredkontace
         Dim mLicence As Boolean = e.Result(3)
         Dim icZak As String = e.Result(4)
 
-        Dim pomDoc As Object = Nothing
-        pomDoc = DejPredkontace(DejIc(mLicence, icZak), agenda)
+        Dim pole As Object = DejPredkontace(DejIc(mLicence, icZak), agenda)
 
-        RaiseEvent DejData(pomDoc, chyba)
+        RaiseEvent DejData(pole, chyba)
     End Sub
 
     ''' <summary>

@@ -21,7 +21,7 @@ Public Class ZalohaPohoda
             ' The database name and the switch go to the program as one argument string, separated
             ' by a space.
             args(1) = zakDatabase & " " & "/Z"
-            BGW1.RunWorkerAsync(DirectCast(args, Object))
+            BGW1.RunWorkerAsync(args)
         Else
             MessageBox.Show("Nelze provést zálohu. Není sw Pohoda spuštěn?", "Chyba zálohy", MessageBoxButtons.OK, MessageBoxIcon.Error)
             RaiseEvent DejVysl(False)
@@ -93,8 +93,7 @@ Public Class ZalohaPohoda
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BGW1.DoWork
         Dim ok As Boolean = False
         Dim chyba As String = ""
-        Dim args(1) As String
-        args = DirectCast(e.Argument, String())
+        Dim args As String() = DirectCast(e.Argument, String())
         Try
 
             Dim proc As Process = Process.Start(args(0) & "\pohoda.exe", args(1))
