@@ -85,19 +85,19 @@ Public Class LoadFile
         '       List(3)= pocetSloupcu
         '       List(4)= table
         Dim typSou As Integer = e.Argument(8)
-        Dim porList As Integer = 0
+        Dim porRadek As Integer = 0
         Dim pathAndFile As String = e.Argument(0)
         Dim vratList(4) As Object
         ' This stays False when the file is missing, the type is unknown, or Excel could not be
         ' opened or read. bezChyby turns False when reading the rows of a type 1 to 3 file fails.
         vratList(2) = False
         Dim bezChyby As Boolean = True
-        Dim posList As Integer = e.Argument(10)
+        Dim porList As Integer = e.Argument(10)
         Dim od As Integer = e.Argument(2)
-        Dim ks As New List(Of String)
+        Dim poleHlavicky As New List(Of String)
         ' The header is one string with fields split on ';'.
         If (e.Argument(11).length > 0) Then
-            ks = New List(Of String)(CStr(e.Argument(11)).Split(";"c))
+            poleHlavicky = New List(Of String)(CStr(e.Argument(11)).Split(";"c))
         End If
         Dim dataT As New DataTable
         If System.IO.File.Exists(pathAndFile) Then
@@ -120,12 +120,12 @@ Public Class LoadFile
                         Dim radek As Integer = 0
                         Dim poccol As Integer = rRng.Columns.Count - 1
                         Try
-                            For porList = 1 To rRng.Rows.Count
+                            For porRadek = 1 To rRng.Rows.Count
                                 ' od is the 1-based number of the first sheet row to read here,
                                 ' because NactiFile passes odRow unchanged for type 1.
-                                If porList >= od Then
+                                If porRadek >= od Then
                                     For cl As Integer = 0 To rRng.Columns.Count - 1
-                                        p(cl, radek) = rRng.Cells(porList, cl + 1).Value
+                                        p(cl, radek) = rRng.Cells(porRadek, cl + 1).Value
                                     Next
                                     radek += 1
                                 End If
@@ -162,15 +162,14 @@ Public Class LoadFile
                             excelReader = ExcelDataReader.ExcelReaderFactory.CreateOpenXmlReader(stream)
                         End If
                         Dim ds As DataSet = excelReader.AsDataSet()
-                        Dim pocetR As Integer = 0
-                        ' posList is a 1-based sheet index.
-                        pocetR = ds.Tables(posList - 1).Rows.Count
-                        Dim pocetC As Integer = ds.Tables(posList - 1).Columns.Count - 1
+                        ' porList is a 1-based sheet index.
+                        Dim pocetR As Integer = ds.Tables(porList - 1).Rows.Count
+                        Dim pocetC As Integer = ds.Tables(porList - 1).Columns.Count - 1
                         excelReader.Reset()
                         vratList(3) = pocetC
                         Dim p(pocetC, pocetR) As String
                         Dim radek As Integer = 0
-                        dataT = ds.Tables(posList - 1)
+                        dataT = ds.Tables(porList - 1)
                         Try
                             If od > 0 Then
                                 For i = 0 To od - 1
@@ -195,22 +194,22 @@ Public Class LoadFile
                             End If
                             ' dataT refers to this same table, so the loop sees the rows left
                             ' after the skipped rows and the header row were deleted.
-                            For Each radekDat As DataRow In ds.Tables(posList - 1).Rows
-                                Dim vsch As Boolean = False
+                            For Each radekDat As DataRow In ds.Tables(porList - 1).Rows
+                                Dim neprazdny As Boolean = False
                                 For i = 0 To radekDat.ItemArray.Count - 1
                                     If IsDBNull(radekDat(i)) Then
                                         p(i, radek) = ""
                                     Else
-                                        vsch = True
+                                        neprazdny = True
                                         p(i, radek) = radekDat(i).ToString
                                     End If
                                 Next
                                 ' Rows that are all DBNull are not counted, so the next row
                                 ' overwrites their slot in p.
-                                If vsch Then
+                                If neprazdny Then
                                     radek += 1
                                 End If
-                                porList += 1
+                                porRadek += 1
                             Next
 
                         Catch ex As Exception
@@ -243,11 +242,11 @@ Public Class LoadFile
                             ' and reserves one more row.
                             If (pocetRadku = od) Then
                                 pocetSloupcu = list.length - 1
-                                If ks.Count > 0 Then
+                                If poleHlavicky.Count > 0 Then
 
 
-                                    If pocetSloupcu < ks.Count - 1 Then
-                                        pocetSloupcu = ks.Count - 1
+                                    If pocetSloupcu < poleHlavicky.Count - 1 Then
+                                        pocetSloupcu = poleHlavicky.Count - 1
                                         pocetRadku += 1
                                     End If
                                 End If
@@ -273,8 +272,8 @@ Public Class LoadFile
                                 Dim hl1 As Boolean = True
                                 While Not sr2.EndOfStream
                                     If hl1 Then
-                                        If ks.Count > 0 Then
-                                            list = ks.ToArray()
+                                        If poleHlavicky.Count > 0 Then
+                                            list = poleHlavicky.ToArray()
                                             ' Extra fields are dropped so that a wider header or
                                             ' line cannot go past the array bound.
                                             Dim xp As Integer = (list.length - 1)
@@ -291,9 +290,9 @@ Public Class LoadFile
                                     End If
                                     list = sr2.ReadLine.Split(e.Argument(1))
                                     If list.length > 1 Then
-                                        ' porList counts only multi-field lines, matching the
+                                        ' porRadek counts only multi-field lines, matching the
                                         ' first pass.
-                                        If porList >= od And porList <= pocetRadku Then
+                                        If porRadek >= od And porRadek <= pocetRadku Then
                                             Dim xp As Integer = (list.length - 1)
                                             If xp > pocetSloupcu Then
                                                 xp = pocetSloupcu
@@ -304,7 +303,7 @@ Public Class LoadFile
                                             Next
                                             radek += 1
                                         End If
-                                        porList += 1
+                                        porRadek += 1
                                     End If
 
                                 End While
@@ -331,7 +330,7 @@ Public Class LoadFile
                     Dim tabulka As New DataTable
                     If System.IO.File.Exists(pathAndFile) Then
                         Using reader As XmlReader = XmlReader.Create(pathAndFile)
-                            porList = 0
+                            porRadek = 0
                             Dim cesta As String = ""
                             Dim novyRadek As Boolean = True
                             Dim listElement As New List(Of String)
@@ -340,9 +339,9 @@ Public Class LoadFile
                                 ' od is compared with the number of whitespace nodes read so far,
                                 ' not with elements or lines.
                                 If reader.NodeType = XmlNodeType.Whitespace Then
-                                    porList += 1
+                                    porRadek += 1
                                 End If
-                                If porList >= od Then
+                                If porRadek >= od Then
                                     If reader.NodeType = XmlNodeType.Element Then
                                         ' An empty element such as <a/> has no EndElement, so
                                         ' adding it to the path would leave it there for good.
@@ -369,7 +368,7 @@ Public Class LoadFile
                                                     ' column whose path equals cesta.
                                                     If sloupec.ColumnName.Substring(sloupec.ColumnName.IndexOf(" *** ") + 5).Equals(cesta) Then
                                                         lastElement = cesta
-                                                        tabulka.Rows(radekIdx)(sloupec.ColumnName) = reader.Value.ToString
+                                                        tabulka.Rows(radekIdx)(sloupec.ColumnName) = reader.Value
                                                         nalezeno = True
                                                     End If
                                                 Next
@@ -398,8 +397,7 @@ Public Class LoadFile
                                                     radekIdx += 1
                                                 End If
                                                 lastElement = cesta
-                                                tabulka.Rows(radekIdx)(nazevSl) = reader.Value.ToString
-                                                tabulka.Rows(radekIdx)(nazevSl) = reader.Value.ToString
+                                                tabulka.Rows(radekIdx)(nazevSl) = reader.Value
                                             End If
                                         End If
                                     End If
@@ -411,7 +409,7 @@ Public Class LoadFile
                                         End If
                                         ' A new row starts only when the path is empty again,
                                         ' which happens after the outermost tracked element
-                                        ' closes. Elements opened before porList reached od are
+                                        ' closes. Elements opened before porRadek reached od are
                                         ' never part of cesta.
                                         If cesta.Equals("") Then
                                             novyRadek = True
