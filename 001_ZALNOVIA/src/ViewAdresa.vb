@@ -1,5 +1,5 @@
 Public Class ViewAdresa
-    Public Event CloseFormOk(ByVal sklad As String)
+    Public Event CloseFormOk(ByVal firma As String)
     Public Event CloseForm()
     Dim lvwColumnSorter As ListViewColumnSorter
 
@@ -67,11 +67,11 @@ Public Class ViewAdresa
         End With
     End Sub
     Public Sub Vyber()
-        Dim cislo As String = ""
+        Dim firma As String = ""
         ' Column 1 is the company (Firma), not the Id in column 0. With nothing selected the
         ' caller still gets CloseFormOk, with an empty string.
-        If LVAdr.SelectedItems.Count > 0 Then cislo = LVAdr.SelectedItems(0).SubItems(1).Text
-        RaiseEvent CloseFormOk(cislo)
+        If LVAdr.SelectedItems.Count > 0 Then firma = LVAdr.SelectedItems(0).SubItems(1).Text
+        RaiseEvent CloseFormOk(firma)
         ' Closing raises FormClosed, so the caller gets CloseFormOk first and then CloseForm.
         Me.Close()
     End Sub
@@ -85,9 +85,9 @@ Public Class ViewAdresa
     End Sub
 
     Private Sub LVAdr_MouseDoubleClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles LVAdr.MouseDoubleClick
-        Dim cislo As String = ""
-        If LVAdr.SelectedItems.Count > 0 Then cislo = LVAdr.SelectedItems(0).SubItems(1).Text
-        RaiseEvent CloseFormOk(cislo)
+        Dim firma As String = ""
+        If LVAdr.SelectedItems.Count > 0 Then firma = LVAdr.SelectedItems(0).SubItems(1).Text
+        RaiseEvent CloseFormOk(firma)
         Me.Close()
     End Sub
 
@@ -147,23 +147,23 @@ Public Class ViewAdresa
         LVAdr.Items.Clear()
         TBHledej.Text = ""
         Dim item As New ListViewItem
-        For bunka = 0 To p2d.getLength(1) - 1
-            If Not IsNothing(p2d(0, bunka)) Then
-                item = LVAdr.Items.Add(p2d(0, bunka))
-                item.SubItems.Add(p2d(1, bunka))
-                item.SubItems.Add(p2d(2, bunka))
-                item.SubItems.Add(p2d(3, bunka))
-                item.SubItems.Add(p2d(4, bunka))
-                item.SubItems.Add(p2d(5, bunka))
+        For i = 0 To p2d.getLength(1) - 1
+            If Not IsNothing(p2d(0, i)) Then
+                item = LVAdr.Items.Add(p2d(0, i))
+                item.SubItems.Add(p2d(1, i))
+                item.SubItems.Add(p2d(2, i))
+                item.SubItems.Add(p2d(3, i))
+                item.SubItems.Add(p2d(4, i))
+                item.SubItems.Add(p2d(5, i))
             End If
         Next
         Me.ShowDialog()
     End Sub
 
     Private Sub BOk_Click(sender As Object, e As EventArgs) Handles BOk.Click
-        Dim cislo As String = ""
-        If LVAdr.SelectedItems.Count > 0 Then cislo = LVAdr.SelectedItems(0).SubItems(1).Text
-        RaiseEvent CloseFormOk(cislo)
+        Dim firma As String = ""
+        If LVAdr.SelectedItems.Count > 0 Then firma = LVAdr.SelectedItems(0).SubItems(1).Text
+        RaiseEvent CloseFormOk(firma)
         Me.Close()
     End Sub
 
@@ -176,13 +176,13 @@ Public Class ViewAdresa
     ''' CheckedChanged fires for both the old and the new button, so switching clears the text and
     ''' searches twice.
     ''' </summary>
-    Private Sub RBCislo_CheckedChanged(sender As Object, e As System.EventArgs) Handles RBFirma.CheckedChanged
+    Private Sub RBFirma_CheckedChanged(sender As Object, e As System.EventArgs) Handles RBFirma.CheckedChanged
         TBHledej.Text = ""
         Hledej()
         TBHledej.Select(0, 0)
     End Sub
 
-    Private Sub RBNazev_CheckedChanged(sender As Object, e As System.EventArgs) Handles RBJmeno.CheckedChanged
+    Private Sub RBJmeno_CheckedChanged(sender As Object, e As System.EventArgs) Handles RBJmeno.CheckedChanged
         TBHledej.Text = ""
         Hledej()
         TBHledej.Select(0, 0)

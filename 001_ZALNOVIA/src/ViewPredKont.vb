@@ -130,7 +130,7 @@ Public Class ViewPredKont
         lvwColumnSorter = New ListViewColumnSorter()
 
         'Přiřazení instance k ListView
-        LVPredKont.ListViewItemSorter = CType(lvwColumnSorter, IComparer)
+        LVPredKont.ListViewItemSorter = lvwColumnSorter
         ' ShowIn fills the list before ShowDialog, so the count is already known here.
         LPocet.Text = LVPredKont.Items.Count
         If RBCislo.Checked = False And RBNazev.Checked = False Then RBNazev.Checked = True

@@ -8,7 +8,7 @@ Public Class ViewStrediska
     Public Event CloseFormOk(ByVal sklad As String)
     Public Event CloseForm()
 
-    Private Sub ViewSrediska_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ViewStrediska_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         RaiseEvent CloseForm()
     End Sub
 
@@ -53,13 +53,13 @@ Public Class ViewStrediska
     End Sub
 
     Private Sub Vyber()
-        Dim adr As String = ""
+        Dim stredisko As String = ""
 
         If Me.LVStrediska.SelectedItems.Count > 0 Then
-            adr = Me.LVStrediska.SelectedItems.Item(0).SubItems.Item(1).Text
+            stredisko = Me.LVStrediska.SelectedItems.Item(0).SubItems.Item(1).Text
         End If
 
-        RaiseEvent CloseFormOk(adr)
+        RaiseEvent CloseFormOk(stredisko)
         Me.Close()
     End Sub
 
@@ -72,13 +72,13 @@ Public Class ViewStrediska
     End Sub
 
     Private Sub LVStrediska_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles LVStrediska.MouseDoubleClick
-        Dim adr As String = ""
+        Dim stredisko As String = ""
 
         If Me.LVStrediska.SelectedItems.Count > 0 Then
-            adr = Me.LVStrediska.SelectedItems.Item(0).SubItems.Item(1).Text
+            stredisko = Me.LVStrediska.SelectedItems.Item(0).SubItems.Item(1).Text
         End If
 
-        RaiseEvent CloseFormOk(adr)
+        RaiseEvent CloseFormOk(stredisko)
         Me.Close()
     End Sub
 
@@ -87,7 +87,7 @@ Public Class ViewStrediska
         TBHledej.Select()
     End Sub
 
-    Private Sub LVAdr_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles LVStrediska.ColumnClick
+    Private Sub LVStrediska_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles LVStrediska.ColumnClick
         ' Determine if clicked column is already the column that is being sorted.
         If (e.Column = lvwColumnSorter.SortColumn) Then
             ' Reverse the current sort direction for this column.
@@ -167,18 +167,18 @@ Public Class ViewStrediska
     End Sub
 
     Private Sub BOk_Click(sender As Object, e As EventArgs) Handles BOk.Click
-        Dim adr As String = ""
+        Dim stredisko As String = ""
         If Me.LVStrediska.SelectedItems.Count > 0 Then
-            adr = Me.LVStrediska.SelectedItems.Item(0).SubItems.Item(1).Text
+            stredisko = Me.LVStrediska.SelectedItems.Item(0).SubItems.Item(1).Text
         End If
 
-        RaiseEvent CloseFormOk(adr)
+        RaiseEvent CloseFormOk(stredisko)
         Me.Close()
 
 
     End Sub
 
-    Private Sub LVAdr_KeyUp(sender As Object, e As KeyEventArgs) Handles LVStrediska.KeyUp
+    Private Sub LVStrediska_KeyUp(sender As Object, e As KeyEventArgs) Handles LVStrediska.KeyUp
         If e.KeyCode = Keys.Enter Then Vyber()
         If e.KeyCode = Keys.Escape Then Me.Close()
     End Sub

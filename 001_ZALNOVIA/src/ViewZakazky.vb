@@ -49,11 +49,11 @@ Public Class ViewZakazky
     End Sub
 
     Private Sub Vyber()
-        Dim Sdr As String
-        Sdr = ""
+        Dim zakazka As String
+        zakazka = ""
         ' Column 1 holds the order number; with no selection an empty string is passed.
-        If LVZakazky.SelectedItems.Count Then Sdr = LVZakazky.SelectedItems(0).SubItems(1).Text
-        RaiseEvent CloseFormOk(Sdr)
+        If LVZakazky.SelectedItems.Count Then zakazka = LVZakazky.SelectedItems(0).SubItems(1).Text
+        RaiseEvent CloseFormOk(zakazka)
 
         Me.Close()
     End Sub
@@ -73,11 +73,11 @@ Public Class ViewZakazky
     End Sub
 
     Private Sub LVZakazky_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles LVZakazky.MouseDoubleClick
-        Dim Sdr As String
-        Sdr = ""
+        Dim zakazka As String
+        zakazka = ""
         ' ListView MouseDoubleClick
-        If LVZakazky.SelectedItems.Count Then Sdr = LVZakazky.SelectedItems(0).SubItems(1).Text
-        RaiseEvent CloseFormOk(Sdr)
+        If LVZakazky.SelectedItems.Count Then zakazka = LVZakazky.SelectedItems(0).SubItems(1).Text
+        RaiseEvent CloseFormOk(zakazka)
         Me.Close()
     End Sub
 
@@ -90,7 +90,7 @@ Public Class ViewZakazky
 
     End Sub
 
-    Private Sub LVAdr_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles LVZakazky.ColumnClick
+    Private Sub LVZakazky_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles LVZakazky.ColumnClick
 
         ' Determine whether the column is the same as the last column clicked.
         If e.Column = lvwColumnSorter.SortColumn Then
@@ -111,7 +111,7 @@ Public Class ViewZakazky
 
     End Sub
 
-    Private Sub ViewAdresa_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ViewZakazky_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         With LVZakazky
             If .Columns.Count = 0 Then
 
@@ -151,14 +151,14 @@ Public Class ViewZakazky
     End Sub
 
     Private Sub BOk_Click(sender As Object, e As EventArgs) Handles BOk.Click
-        Dim Sdr As String
-        Sdr = ""
-        If LVZakazky.SelectedItems.Count Then Sdr = LVZakazky.SelectedItems(0).SubItems(1).Text
-        RaiseEvent CloseFormOk(Sdr)
+        Dim zakazka As String
+        zakazka = ""
+        If LVZakazky.SelectedItems.Count Then zakazka = LVZakazky.SelectedItems(0).SubItems(1).Text
+        RaiseEvent CloseFormOk(zakazka)
         Me.Close()
     End Sub
 
-    Private Sub LVAdr_KeyUp(sender As Object, e As KeyEventArgs) Handles LVZakazky.KeyUp
+    Private Sub LVZakazky_KeyUp(sender As Object, e As KeyEventArgs) Handles LVZakazky.KeyUp
         If e.KeyCode = Keys.Enter Then
             ' Vybere nalezene objednavky
 
