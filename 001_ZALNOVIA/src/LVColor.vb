@@ -71,7 +71,7 @@ Public Class LVColor
     ''' <summary>
     ''' Compares subitems 5 and 6. Empty text counts as 0, and equal amounts colour Salmon here.
     ''' </summary>
-    Public Sub LVColor2(ByRef lv As ListView)
+    Public Sub ListViewColor(ByRef lv As ListView)
         For i = 0 To lv.Items.Count - 1
 
             If lv.Items(i).SubItems(6).Text = "Text" Then

@@ -87,7 +87,7 @@ Public Class ViewDetailObj
         LObj.Text = LVObj.Items.Count
 
         Dim t As New ZALNOVIA.LVColor
-        t.LVColor2(LVObj)
+        t.ListViewColor(LVObj)
 
     End Sub
 
