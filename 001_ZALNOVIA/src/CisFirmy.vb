@@ -52,10 +52,10 @@ Public Class CisFirmy
             ' A number already in the file blocks the save and puts focus back on the number box.
             If fw.isNewKey(TBCisFirmy.Text, fileName, True, True) Then
                 If IsDatabaze() Then
-                    Dim ole As New List(Of String) From {
+                    Dim polozky As New List(Of String) From {
                         TBCisFirmy.Text, TBNazFirmy.Text, TBDatabaze.Text
                     }
-                    fw.Save_to_file(fileName, fw.Get_retez(ole), True, True)
+                    fw.Save_to_file(fileName, fw.Get_retez(polozky), True, True)
                     ' Clears the boxes, returns to new-entry mode and reloads the grid from the
                     ' file, so the saved row appears.
                     Empty_items()
@@ -67,12 +67,12 @@ Public Class CisFirmy
             End If
         Else
             If IsDatabaze() Then
-                Dim ole As New List(Of String) From {
+                Dim polozky As New List(Of String) From {
                         TBCisFirmy.Text, TBNazFirmy.Text, TBDatabaze.Text
                     }
                 ' The number box is disabled while editing, so this key is always the number of
                 ' the row that was picked.
-                fw.Replace_to_file(fileName, TBCisFirmy.Text, fw.Get_retez(ole), True)
+                fw.Replace_to_file(fileName, TBCisFirmy.Text, fw.Get_retez(polozky), True)
                 Empty_items()
             Else
                 TBDatabaze.Select()
@@ -88,9 +88,8 @@ Public Class CisFirmy
                     Do Until sr.EndOfStream
                         Dim radek As String = sr.ReadLine
                         If radek <> "" Then
-                            Dim ole() As String = FW.Get_pole(radek)
-                            Dim ole_new As String() = ole.ToArray()
-                            GVData.Rows.Add(ole_new)
+                            Dim pole() As String = FW.Get_pole(radek)
+                            GVData.Rows.Add(pole)
                         End If
                     Loop
                 End Using
@@ -163,16 +162,10 @@ Public Class CisFirmy
         If Not newRow Then
             Dim i As Integer = e.RowIndex
             If i > -1 Then
-                If i > -1 Then
-                    If i > -1 Then
-                        If i > -1 Then
-                            TBCisFirmy.Text = GVData.Rows(i).Cells(0).Value
-                            TBNazFirmy.Text = GVData.Rows(i).Cells(1).Value
-                            TBDatabaze.Text = GVData.Rows(i).Cells(2).Value
-                            TBCisFirmy.Enabled = False
-                        End If
-                    End If
-                End If
+                TBCisFirmy.Text = GVData.Rows(i).Cells(0).Value
+                TBNazFirmy.Text = GVData.Rows(i).Cells(1).Value
+                TBDatabaze.Text = GVData.Rows(i).Cells(2).Value
+                TBCisFirmy.Enabled = False
             End If
         End If
     End Sub
