@@ -97,7 +97,7 @@ Public Class SablNast
     ''' always read.
     ''' </summary>
     Public Function SablonaNeni(typ As String, nameSablona As String) As Boolean
-        Dim nene As Boolean = True
+        Dim neni As Boolean = True
         Dim cesta As String = IO.Directory.GetCurrentDirectory & soubor
         If IO.File.Exists(cesta) Then
             Using sr = New IO.StreamReader(cesta)
@@ -105,13 +105,13 @@ Public Class SablNast
                     Dim zaz As String = sr.ReadLine
                     Dim rozd = zaz.Split(cDost)
                     If rozd(0) = typ And rozd(1) = nameSablona Then
-                        nene = False
+                        neni = False
                     End If
                 End While
             End Using
         End If
 
-        Return nene
+        Return neni
     End Function
 
     ''' <summary>
@@ -150,7 +150,6 @@ Public Class SablNast
                 While Not sr1.EndOfStream
                     Dim zaz As String = sr1.ReadLine
                     Dim rozd = zaz.Split(cDost)
-                    Dim pomDelka As Integer = rozd.length
                     If rozd(0) = typ And rozd(1) = nameSablona Then
                         retez = zaz
                     End If

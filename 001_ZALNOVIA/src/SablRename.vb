@@ -26,7 +26,7 @@ Public Class SablRename
     ''' This runs on every close, so after a successful action listeners get CloseFormOk first and
     ''' then CloseForm.
     ''' </summary>
-    Private Sub RenameSabl_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub SablRename_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         RaiseEvent CloseForm()
     End Sub
 
@@ -56,7 +56,7 @@ Public Class SablRename
                                         rozd(1) = TBNewName.Text
                                     End If
                                     zaz = ""
-                                    For x As Object = 0 To rozd.length - 1 Step 1
+                                    For x As Integer = 0 To rozd.length - 1 Step 1
                                         zaz = zaz & rozd(x)
                                         If rozd.length - 1 <> x Then
                                             zaz = zaz & cDost
@@ -102,7 +102,7 @@ Public Class SablRename
                                     zaz = ""
                                     ' The separator goes before every field but the first:
                                     ' "A","B","C" gives A, cDost, B, cDost, C.
-                                    For x As Object = 0 To rozd.length - 1 Step 1
+                                    For x As Integer = 0 To rozd.length - 1 Step 1
                                         If x <> 0 Then zaz = zaz & cDost
                                         zaz = zaz & rozd(x)
                                     Next
