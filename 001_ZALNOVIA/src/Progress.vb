@@ -9,8 +9,7 @@ Public Class Progress
         LProc.Text = txtProcento
         LTime.Text = txtTime
         Show()
-        Dim timZ As Date = Nothing
-        timZ = Now : timV = timZ
+        timV = Now
     End Sub
 
     Private Sub LProc_TextChanged(sender As Object, e As EventArgs) Handles LProc.TextChanged

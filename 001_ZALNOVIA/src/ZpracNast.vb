@@ -59,7 +59,7 @@ Public Class ZpracNast
     End Function 'LoadIni
 
     Function LoadNast() As Object 'data z *.txt souboru nastaveni
-        Dim referencness(10) As String 'zde jsou ulozena data uzivatele
+        Dim nastaveni(10) As String 'zde jsou ulozena data uzivatele
         If File.Exists("nastav.txt") Then 'kontrola existence souboru
             Using sr As New StreamReader("nastav.txt")
                 ' Only the first line of the file is read.
@@ -67,23 +67,23 @@ Public Class ZpracNast
                 If radek <> "" Then 'test zda radek obsahuje data
                     ' Values must not contain a semicolon, or later fields shift. For example,
                     ' "a;b;c" fills indexes 0 to 2, and the rest stay Nothing.
-                    Dim justChars As Object = radek.Split(";")
-                    Dim pocet As Integer = radek.Split(";").Count
-                    If pocet > 0 Then referencness(0) = justChars(0)
-                    If pocet > 1 Then referencness(1) = justChars(1)
-                    If pocet > 2 Then referencness(2) = justChars(2)
-                    If pocet > 3 Then referencness(3) = justChars(3)
-                    If pocet > 4 Then referencness(4) = justChars(4)
-                    If pocet > 5 Then referencness(5) = justChars(5)
-                    If pocet > 6 Then referencness(6) = justChars(6)
-                    If pocet > 7 Then referencness(7) = justChars(7)
-                    If pocet > 8 Then referencness(8) = justChars(8)
-                    If pocet > 9 Then referencness(9) = justChars(9)
-                    If pocet > 10 Then referencness(10) = justChars(10)
+                    Dim polozky As String() = radek.Split(";")
+                    Dim pocet As Integer = polozky.Length
+                    If pocet > 0 Then nastaveni(0) = polozky(0)
+                    If pocet > 1 Then nastaveni(1) = polozky(1)
+                    If pocet > 2 Then nastaveni(2) = polozky(2)
+                    If pocet > 3 Then nastaveni(3) = polozky(3)
+                    If pocet > 4 Then nastaveni(4) = polozky(4)
+                    If pocet > 5 Then nastaveni(5) = polozky(5)
+                    If pocet > 6 Then nastaveni(6) = polozky(6)
+                    If pocet > 7 Then nastaveni(7) = polozky(7)
+                    If pocet > 8 Then nastaveni(8) = polozky(8)
+                    If pocet > 9 Then nastaveni(9) = polozky(9)
+                    If pocet > 10 Then nastaveni(10) = polozky(10)
                 End If
             End Using
         End If
-        Return referencness
+        Return nastaveni
     End Function 'LoadNast
 
     Sub SaveIni(ByVal pole As Object) 'uloz.nastaveni do souboru *.ini
@@ -100,13 +100,13 @@ Public Class ZpracNast
 
     Sub SaveNast(ByVal pole As Object) 'uloz nastaveni do souboru *txt
         Using sw As New StreamWriter("nastav.txt")
-            Dim netext As String = ""
-            For i As Object = 0 To pole.length - 1
+            Dim radek As String = ""
+            For i As Integer = 0 To pole.length - 1
                 ' Fields are joined with no trailing separator, so {"a","b"} is written as "a;b".
-                netext = netext & pole(i)
-                If i <> pole.length - 1 Then netext = netext & ";"
+                radek = radek & pole(i)
+                If i <> pole.length - 1 Then radek = radek & ";"
             Next
-            sw.WriteLine(netext)
+            sw.WriteLine(radek)
             sw.Flush()
         End Using
     End Sub 'SaveNast
