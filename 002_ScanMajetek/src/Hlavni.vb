@@ -48,14 +48,14 @@ Public Class Hlavni
     End Sub
 
     Private Sub Hlavni_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim MySybleConfig As ObsluhaNastaveni = New ObsluhaNastaveni
+        Dim obslNast As ObsluhaNastaveni = New ObsluhaNastaveni
         ' The grid starts 80 px taller because the optional-parameter panel starts hidden.
         ' Set_GVData_Height then shrinks or grows it by the same 80 on each toggle, so both values
         ' must stay equal.
         GVData.Height = GVData.Height + 80
         PVolParam.Visible = False
-        MySybleConfig.NactiNast()
-        MySybleConfig.LoadNastOstatni()
+        obslNast.NactiNast()
+        obslNast.LoadNastOstatni()
         'Kontroluje zda existuje adresář log, pokud ne tak ho vytvoří
         If Not System.IO.Directory.Exists("log") Then
             System.IO.Directory.CreateDirectory("log")
@@ -129,15 +129,15 @@ Public Class Hlavni
     End Sub
 
     Private Sub Hlavni_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
-        Dim MySybleConfig As ObsluhaNastaveni = New ObsluhaNastaveni
-        MySybleConfig.SaveNastOstatni()
+        Dim obslNast As ObsluhaNastaveni = New ObsluhaNastaveni
+        obslNast.SaveNastOstatni()
     End Sub
 
     Private Sub Konec_nastaveni() Handles Nastaveni.CloseForm
-        Dim MySybleConfig As ObsluhaNastaveni = New ObsluhaNastaveni
+        Dim obslNast As ObsluhaNastaveni = New ObsluhaNastaveni
         ' Settings are read again after the settings form closes, so changes made there take
         ' effect.
-        MySybleConfig.NactiNast()
+        obslNast.NactiNast()
     End Sub
 
     Private Sub JenKonecRename() Handles SablNastRen.CloseForm
@@ -283,13 +283,13 @@ Public Class Hlavni
     ''' the check box state.
     ''' </summary>
     Private Sub Set_GVData_Height()
-        Dim gHeihgt As Integer = GVData.Height
+        Dim vyska As Integer = GVData.Height
         Dim rozd As Integer = 80
         If ChBVolParam.Checked = True Then
-            GVData.Height = gHeihgt - rozd
+            GVData.Height = vyska - rozd
             PVolParam.Visible = True
         Else
-            GVData.Height = gHeihgt + rozd
+            GVData.Height = vyska + rozd
             PVolParam.Visible = False
         End If
     End Sub
@@ -299,15 +299,15 @@ Public Class Hlavni
     End Sub
 
     Private Sub BZasPoh_Click(sender As Object, e As EventArgs) Handles BZasPoh.Click
-        Dim Majetek As LoadMajetek = New LoadMajetek()
+        Dim nacteniMajetku As LoadMajetek = New LoadMajetek()
         Dim fce As ZALNOVIA.CisFirmyFunkce = New ZALNOVIA.CisFirmyFunkce
         Dim FirmyList As List(Of String) = fce.Dej_pole_firem(MultiLicence, fileNameFirmy)
-        Majetek.NactiMajetek(FirmyList)
+        nacteniMajetku.NactiMajetek(FirmyList)
     End Sub
 
     Private Sub BZasDoCtecky_Click(sender As Object, e As EventArgs) Handles BZasDoCtecky.Click
-        Dim SendMajetkem As SendMajetek = New SendMajetek()
-        SendMajetkem.OdesliMajetek()
+        Dim odeslaniMajetku As SendMajetek = New SendMajetek()
+        odeslaniMajetku.OdesliMajetek()
     End Sub
 
     Private Sub BObnova_Click(sender As Object, e As EventArgs) Handles BObnova.Click
