@@ -115,8 +115,7 @@ Public Class LoadData
                         Dim pocet As Integer = Directory.GetFiles(cestaNice).Count
                         Dim poradi As Integer = 0
                         Dim pocetDat As Integer
-                        Dim datFiles As New List(Of String)
-                        datFiles = DejSpecFile(cestaNice, ".dat", False)
+                        Dim datFiles As List(Of String) = DejSpecFile(cestaNice, ".dat", False)
                         pocetDat = datFiles.Count
                         If import AndAlso pocetDat > 0 Then
                             ' With device checking on, ViewFile lets the user pick one file and
@@ -126,8 +125,8 @@ Public Class LoadData
                                 Hlavni.Enabled = False
 
                                 Hlavni.selFile = ""
-                                Dim vrv As New ViewFile(datFiles, True)
-                                vrv.ShowDialog()
+                                Dim vf As New ViewFile(datFiles, True)
+                                vf.ShowDialog()
                             Else
                                 Hlavni.selFile = "vse"
                             End If
@@ -151,7 +150,6 @@ Public Class LoadData
                     End If
                 Else
                     Dim shell As New Shell32.Shell
-                    shell = New Shell32.Shell
                     Dim sdilFolder As Shell32.Folder2
                     If cesta.Substring(cesta.Length - 5, 5).ToLower = "\data" Then
                         sdilFolder = shell.NameSpace(cesta)
@@ -166,8 +164,7 @@ Public Class LoadData
                     If sreader Then
                         Dim pocet As Integer = sdilFolder.Items.Count
                         Dim poradi As Integer = 0
-                        Dim datFiles As New List(Of String)
-                        datFiles = DejSpecFile(sdilFolder, ".dat", True)
+                        Dim datFiles As List(Of String) = DejSpecFile(sdilFolder, ".dat", True)
                         Dim pocetDat As Integer = datFiles.Count
                         If import AndAlso pocetDat > 0 Then
 
@@ -175,8 +172,8 @@ Public Class LoadData
                                 Hlavni.Enabled = False
 
                                 Hlavni.selFile = ""
-                                Dim vrv As New ViewFile(datFiles, True)
-                                vrv.ShowDialog()
+                                Dim vf As New ViewFile(datFiles, True)
+                                vf.ShowDialog()
                             Else
                                 Hlavni.selFile = "vse"
                             End If
@@ -232,7 +229,6 @@ Public Class LoadData
             Dim cestaNew As String = System.IO.Directory.GetCurrentDirectory & "\import\archiv\" & fi.Name
 
             Dim radek As List(Of String)
-            Dim cislo As Integer = 0
             With Hlavni
                 If fi.Extension.ToLower = ".dat" Then
                     Using sr As StreamReader = New StreamReader(cestaStare)
@@ -241,10 +237,10 @@ Public Class LoadData
                             ' "a;b;c;d;e" gives 5 fields, 6 with the name, 7 with the
                             ' multi-licence identification.
                             radek = sr.ReadLine.Split(";").ToList
-                            radek.Add(fi.Name.ToString)
+                            radek.Add(fi.Name)
                             If Hlavni.MultiLicence Then
                                 Dim clsListDat As New ZALNOVIA.FileWork
-                                radek.Add(clsListDat.DejIdentifikaci(fi.Name.ToString, "$"))
+                                radek.Add(clsListDat.DejIdentifikaci(fi.Name, "$"))
                                 If radek.Count = 7 Then
                                     .GVData.Rows.Add(radek.ToArray)
                                 Else
@@ -262,7 +258,6 @@ Public Class LoadData
                                     ok = False
                                 End If
                             End If
-                            cislo = cislo + 1
                         End While
                     End Using
                 End If
@@ -271,10 +266,9 @@ Public Class LoadData
                     ' Timestamp as year, then two-digit month, day, hour, minute and second. With
                     ' a four-digit year it has 14 characters and sorts in time order.
                     Dim datum As String = Date.Now.Year & Date.Now.Month.ToString("D2") & Date.Now.Day.ToString("D2") & Date.Now.Hour.ToString("D2") & Date.Now.Minute.ToString("D2") & Date.Now.Second.ToString("D2")
-                    Dim cestaAdr As String = IO.Path.GetDirectoryName(cestaStare) & "\"
                     Dim jmenoDat As String = IO.Path.GetFileName(cestaStare)
                     ' The archive name is import\archiv\<timestamp>_<original name>. An exception
-                    ' from the move, for example when archiv is missing, reaches the handler in d.
+                    ' from the move, for example when archiv is missing, reaches the handler in NactiData.
                     cestaNew = IO.Path.GetDirectoryName(cestaNew) & "\" & datum & "_" & jmenoDat
                     File.Move(cestaStare, cestaNew)
                 End If
@@ -283,7 +277,7 @@ Public Class LoadData
 
         Next
         ' In automatic mode the loaded data is passed straight to SendData. The main form is
-        ' re-enabled by d afterwards, and the stored error message is not shown.
+        ' re-enabled by NactiData afterwards, and the stored error message is not shown.
         If Hlavni.ChBAutomat.Checked Then
             Dim poslani As New SendData
             poslani.OdesliData()

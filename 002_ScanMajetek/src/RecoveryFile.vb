@@ -10,7 +10,6 @@ Public Class RecoveryFile
         Dim foldArch = Directory.GetCurrentDirectory() & "\import\archiv"
         Dim foldImp = Directory.GetCurrentDirectory() & "\import"
         Hlavni.selFile = ""
-        Dim tempList As New List(Of String)
         Dim lc As New LoadData
         Dim vf As New ViewFile(lc.DejSpecFile(foldArch, ".dat", False), False)
 
@@ -21,7 +20,6 @@ Public Class RecoveryFile
             For i = 0 To Directory.GetFiles(foldArch).Count - 1
                 Dim actuFile = CStr(Directory.GetFiles(foldArch).GetValue(i))
                 actuFile = IO.Path.GetFileName(actuFile)
-                Dim selectFile = Hlavni.selFile
                 If actuFile = Hlavni.selFile Then
                     Dim destFile = Hlavni.selFile
                     ' Everything up to and including the first underscore is removed, e.g.

@@ -17,8 +17,7 @@ Public Class ViewFile
         LVFile.View = View.Details
         Dim dItemi As New ListViewItem
         For i As Integer = 0 To listSpecFile.Count - 1
-            Dim listReco As New List(Of String)
-            listReco = DejRow(listSpecFile(i))
+            Dim listReco As List(Of String) = DejRow(listSpecFile(i))
             If listReco.Count > 0 Then dItemi = LVFile.Items.Add(DejDatTime(listReco(0)))
             If listReco.Count > 1 Then dItemi.SubItems.Add(listReco(1))
             If listReco.Count > 2 Then dItemi.SubItems.Add(listReco(2))
@@ -70,20 +69,20 @@ Public Class ViewFile
         Else
             ls.Add("")
         End If
-        Dim udaj As String = ""
+        Dim zarizeni As String = ""
         For i As Integer = 0 To split.Length - 1
             If split(i).Length > 0 AndAlso split(i).Substring(0, 1) = "#" Then
-                udaj = split(i).Substring(1)
+                zarizeni = split(i).Substring(1)
             End If
         Next
-        ls.Add(udaj)
-        Dim zar As String = ""
+        ls.Add(zarizeni)
+        Dim identifikace As String = ""
         For i As Integer = 0 To split.Length - 1
             If split(i).Length > 0 AndAlso split(i).Substring(0, 1) = "$" Then
-                zar = split(i).Substring(1)
+                identifikace = split(i).Substring(1)
             End If
         Next
-        ls.Add(zar)
+        ls.Add(identifikace)
         If split.Length > 0 Then
             ls.Add(nazFile)
         Else
