@@ -2,18 +2,17 @@ Public Class Message
     Private WithEvents BGW1 As New System.ComponentModel.BackgroundWorker
     Public Sub New(text As String)
 
-        ' Tento hovorč je vyžadován Vývojář aplikací Windows Forms.
+        ' Toto volání vyžaduje návrhář formulářů Windows Forms.
         InitializeComponent()
 
         ' Přidejte libovolný kód pro inicializaci potřebný po volání funkce InitializeComponent().
         LText.Text = text
     End Sub
     Private Sub Message_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim Args(0) As String
         ' Places the form in the bottom-right corner of the primary screen's working area, above
         ' the taskbar.
         Me.Location = New Point(Screen.PrimaryScreen.WorkingArea.Width - Me.Width, Screen.PrimaryScreen.WorkingArea.Height - Me.Height)
-        BGW1.RunWorkerAsync(Args)
+        BGW1.RunWorkerAsync()
     End Sub
     ''' <summary>
     ''' The wait runs off the UI thread, so the form stays responsive for 5 s. RunWorkerCompleted

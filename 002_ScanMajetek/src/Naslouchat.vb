@@ -24,10 +24,9 @@ Public Class Naslouchat
                 Else
                     Dim shell As New Shell32.Shell()
                     Dim sdilfolder As Shell32.Folder = shell.NameSpace(path1)
-                    Dim pocetPolozek = sdilfolder.Items.Count - 1
                     For Each item As FolderItem In sdilfolder.Items()
                         Dim soubor As String = item.Name
-                        If item.Name.ToString.ToLower.Contains(".dat") Then
+                        If soubor.ToLower.Contains(".dat") Then
                             newFile = True
                         End If
                     Next
@@ -44,32 +43,32 @@ Public Class Naslouchat
     ''' early when konec is set.
     ''' </summary>
     Private Sub Wait(ByVal cas As Integer)
-        Dim start As DateTime = DateTime.Now
-        Dim cekej = start.AddSeconds(cas)
+        Dim ted As DateTime = DateTime.Now
+        Dim konecCekani = ted.AddSeconds(cas)
         Dim velikost As Integer = 10
         Dim cykler As Integer = 1
-        Dim DolaTex As Boolean = True
-        While start < cekej
-            start = DateTime.Now
+        Dim zvetsovat As Boolean = True
+        While ted < konecCekani
+            ted = DateTime.Now
             System.Threading.Thread.Sleep(100)
             ' Every third 100 ms step (about 0.3 s) the font changes by one point between 10 and
             ' 30 and the folder is checked. One full grow-and-shrink cycle is 40 steps, about 12
             ' s.
             If cykler > 2 Then
                 BGW1.ReportProgress(velikost)
-                If DolaTex Then
+                If zvetsovat Then
                     velikost = velikost + 1
                 Else
                     velikost = velikost - 1
                 End If
-                If velikost = 30 Then DolaTex = False
+                If velikost = 30 Then zvetsovat = False
                 SeeFile()
                 If newFile Then konec = True
-                If velikost = 10 Then DolaTex = True
+                If velikost = 10 Then zvetsovat = True
                 cykler = 0
             End If
             cykler = cykler + 1
-            If konec Then start = cekej
+            If konec Then ted = konecCekani
         End While
     End Sub
 
