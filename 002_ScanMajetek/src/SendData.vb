@@ -66,7 +66,7 @@ Public Class SendData
     ''' Sets Pozn2 to '0' on every IM and DM record where it is null or only whitespace. The updates
     ''' use a second connection because the first one is still held by the open reader.
     ''' </summary>
-    Private Sub Note_0(mdb As Boolean, connectionString As String)
+    Private Sub NulujPozn2(mdb As Boolean, connectionString As String)
         If mdb Then
             Dim connection As New OleDbConnection(connectionString)
             connection.Open()
@@ -208,26 +208,25 @@ Public Class SendData
     End Function
 
     Private Sub BGW1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BGW1.DoWork
-        ' The argument layout is fixed by the prm array built in f. Indices 6 and 7 are the last
-        ' row and last column index.
+        ' The argument layout is fixed by the prm array built in OdesliData. Indices 6 and 7 are the
+        ' last row and last column index.
         Dim radekCnt As Integer = e.Argument(6)
         Dim slCnt As Integer = e.Argument(7)
-        Dim data(slCnt, radekCnt) As String
-        data = e.Argument(0)
+        Dim data As String(,) = e.Argument(0)
         Dim pFolder As String = e.Argument(1)
         Dim icZak As String = e.Argument(2)
         Dim dtbs As String = e.Argument(3)
         Dim uzjmeno As String = e.Argument(4)
         Dim uzjpass As String = e.Argument(5)
-        Dim polozkyNVP As Boolean = e.Argument(8)
-        Dim polIDM As String = e.Argument(9)
+        Dim NotMicrosoftPass As Boolean = e.Argument(8)
+        Dim ServerName As String = e.Argument(9)
         Dim jmenoAdmin As String = e.Argument(10)
         Dim hesloAdmin As String = e.Argument(11)
-        Dim pouzitZastup As Boolean = e.Argument(12)
-        Dim nmcnPolZaujem As String = e.Argument(13)
-        Dim nmcnPolCorr As String = e.Argument(14)
+        Dim pouzitVolParam As Boolean = e.Argument(12)
+        Dim polZarizeni As String = e.Argument(13)
+        Dim polDatum As String = e.Argument(14)
         Dim pouzZalohu As Boolean = e.Argument(15)
-        Dim zaloha As String = e.Argument(16)
+        Dim fileNameFirmy As String = e.Argument(16)
 
         Dim dataRedukc As Object
         dataRedukc = DejSumPole(data, radekCnt, slCnt)
@@ -236,7 +235,7 @@ Public Class SendData
         ' overwrites the file.
         Dim cestaLog As String = Directory.GetCurrentDirectory() & "\data\log.txt"
 
-        Dim listFirem As List(Of String) = New ZALNOVIA.CisFirmyFunkce().Dej_pole_firem(pouzZalohu, zaloha)
+        Dim listFirem As List(Of String) = New ZALNOVIA.CisFirmyFunkce().Dej_pole_firem(pouzZalohu, fileNameFirmy)
 
         ' From here on radekCnt is the last index of the merged rows, not of the grid rows.
         radekCnt = dataRedukc.GetLength(1) - 1
@@ -251,7 +250,7 @@ Public Class SendData
                 Dim obsluha As New ObsluhaNastaveni
 
                 For radek As Integer = 0 To radekCnt
-                    Dim radekPohoda As String = ""
+                    Dim cestaMdb As String = ""
 
                     If dataRedukc.getlength(0) > 6 Then
                         Dim dtb As String = e.Argument(3)
@@ -267,8 +266,8 @@ Public Class SendData
 
                     End If
 
-                    radekPohoda = obsluha.PathMDB(pFolder, dtbs)
-                    If radekPohoda = "" Then
+                    cestaMdb = obsluha.PathMDB(pFolder, dtbs)
+                    If cestaMdb = "" Then
                         MessageBox.Show("Nenalezen soubor s daty (ani v alternativní cestě ProgramData)", "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         ' Leaving here sets no Result, and RunWorkerCompleted treats that as
                         ' False, so no completion message appears.
@@ -276,17 +275,16 @@ Public Class SendData
                     End If
 
 
-                    Dim Pohoda As String
-                    Pohoda = "Provider=microsoft.Jet.oledb.4.0;Data Source=" & radekPohoda
+                    Dim conStr As String = "Provider=microsoft.Jet.oledb.4.0;Data Source=" & cestaMdb
                     ' Runs before every row, so each null or blank Pozn2 in IM and DM is already
                     ' '0' when read below.
-                    Note_0(True, Pohoda)
-                    connection = New OleDbConnection(Pohoda)
+                    NulujPozn2(True, conStr)
+                    connection = New OleDbConnection(conStr)
                     connection.Open()
                     Dim cmd As New OleDbCommand
                     cmd.Connection = connection
 
-                    connection0 = New OleDbConnection(Pohoda)
+                    connection0 = New OleDbConnection(conStr)
                     connection0.Open()
                     Dim cmd0 As New OleDbCommand
                     cmd0.Connection = connection0
@@ -365,7 +363,7 @@ Public Class SendData
 
                 For radek As Integer = 0 To radekCnt
 
-                    Dim radekPohoda As String = ""
+                    Dim conStr As String = ""
 
                     If dataRedukc.getlength(0) > 6 Then
                         Dim dtb As String = e.Argument(3)
@@ -381,23 +379,23 @@ Public Class SendData
 
                     ' False uses Windows integrated security. True signs in with the administrator
                     ' name and password from arguments 10 and 11.
-                    If polozkyNVP = False Then
-                        radekPohoda = "Server=" & polIDM & ";Initial Catalog=" & dtbs & ";Trusted_Connection=yes;"
+                    If NotMicrosoftPass = False Then
+                        conStr = "Server=" & ServerName & ";Initial Catalog=" & dtbs & ";Trusted_Connection=yes;"
                     Else
-                        radekPohoda = "Server=" & polIDM & ";Initial Catalog=" & dtbs & ";User ID=" & jmenoAdmin & ";Password=" & hesloAdmin & "; Trusted_Connection=false;"
+                        conStr = "Server=" & ServerName & ";Initial Catalog=" & dtbs & ";User ID=" & jmenoAdmin & ";Password=" & hesloAdmin & "; Trusted_Connection=false;"
                     End If
 
-                    Note_0(False, radekPohoda)
-                    connection = New SqlConnection(radekPohoda)
+                    NulujPozn2(False, conStr)
+                    connection = New SqlConnection(conStr)
                     Dim cmd As New SqlCommand
                     ' Local date in yyyy-MM-dd form. It is written only when the date column name
                     ' is set.
-                    Dim data0 As String = DateTime.Now.Year & "-" & DateTime.Now.Month.ToString("D2") & "-" & DateTime.Now.Day.ToString("D2")
+                    Dim datum As String = DateTime.Now.Year & "-" & DateTime.Now.Month.ToString("D2") & "-" & DateTime.Now.Day.ToString("D2")
 
                     connection.Open()
                     cmd.Connection = connection
 
-                    connection0 = New SqlConnection(radekPohoda)
+                    connection0 = New SqlConnection(conStr)
                     Dim cmd0 As New SqlCommand
                     connection0.Open()
                     cmd0.Connection = connection0
@@ -436,18 +434,18 @@ Public Class SendData
                         ' name is added once.
                         vetaUpd = "UPDATE [" & tabulka & "] Set [Pozn2] = @Pozn2"
                         cmd.Parameters.AddWithValue("@Pozn2", Replace(dataRedukc(3, radek).ToString.Trim, ",", "."))
-                        If pouzitZastup Then
-                            If nmcnPolCorr <> "" Then
-                                vetaUpd = vetaUpd & ", [" & nmcnPolCorr & "] = @Datum"
-                                cmd.Parameters.AddWithValue("@Datum", data0)
+                        If pouzitVolParam Then
+                            If polDatum <> "" Then
+                                vetaUpd = vetaUpd & ", [" & polDatum & "] = @Datum"
+                                cmd.Parameters.AddWithValue("@Datum", datum)
                             End If
 
-                            If nmcnPolZaujem <> "" Then
+                            If polZarizeni <> "" Then
 
                                 ' The identifier column is set only when DejIdentifikaci returns
                                 ' non-empty text for column 5.
                                 If pom <> "" Then
-                                    vetaUpd = vetaUpd & ", [" & nmcnPolZaujem & "] = @Ident"
+                                    vetaUpd = vetaUpd & ", [" & polZarizeni & "] = @Ident"
                                     cmd.Parameters.AddWithValue("@Ident", pom)
                                 End If
                             End If
