@@ -21,17 +21,12 @@ Public Class LoadMajetek
         Return fileN
     End Function
     Private Sub BGW1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BGW1.DoWork
-        Dim col As Integer = e.Argument(6)
-        Dim row As Integer = e.Argument(7)
-        Dim Main(row, col) As String
-
-        Dim DbList As String(,) = e.Argument(0)
         Dim PathPohoda As String = e.Argument(1)
         Dim IcZak As String = e.Argument(2)
         Dim Database As String = e.Argument(3)
         Dim NameUziv As String = e.Argument(4)
         Dim PassUziv As String = e.Argument(5)
-        'item(6) a item(7)... využito výše
+        'item(6) a item(7) se zde nevyužívají
         Dim NotMicrosoftPass As Boolean = e.Argument(8)
         Dim ServerName As String = e.Argument(9)
         Dim NameAdmin As String = e.Argument(10)
@@ -278,18 +273,18 @@ Public Class LoadMajetek
         If bon.Kontr_nastaveni = True Then
             progress.ShowIn(ProgressBarStyle.Marquee, "Načtení majetku", "Načtení dat majetku a drobného majetku.", "", "")
             Dim gvD As DataGridView = Hlavni.GVData
-            ' The grid is copied on the UI thread into Main(column, row), so the worker only gets
+            ' The grid is copied on the UI thread into data(column, row), so the worker only gets
             ' plain data.
-            Dim Main(gvD.Columns.Count - 1, gvD.Rows.Count - 1) As String
+            Dim data(gvD.Columns.Count - 1, gvD.Rows.Count - 1) As String
             For i = 0 To gvD.Rows.Count - 1
                 For j = 0 To gvD.Columns.Count - 1
-                    Main(j, i) = gvD.Rows.Item(i).Cells(j).Value
+                    data(j, i) = gvD.Rows.Item(i).Cells(j).Value
                 Next
             Next
             With Hlavni
                 ' Argument indexes must match what BGW1_DoWork reads. Indexes 6 and 7 carry the
                 ' last row and column indexes, not counts.
-                Dim Args() As Object = {Main, .PathPohoda, .IcZak, .Database, .NameUziv, .PassUziv, gvD.Rows.Count - 1, gvD.Columns.Count - 1, .NotMicrosoftPass, .ServerName, .NameAdmin, .PassAdmin, .ChBVolParam.Checked, .TBVolParam1.Text, .TBVolParam2.Text, databazeFirmy}
+                Dim Args() As Object = {data, .PathPohoda, .IcZak, .Database, .NameUziv, .PassUziv, gvD.Rows.Count - 1, gvD.Columns.Count - 1, .NotMicrosoftPass, .ServerName, .NameAdmin, .PassAdmin, .ChBVolParam.Checked, .TBVolParam1.Text, .TBVolParam2.Text, databazeFirmy}
                 BGW1.RunWorkerAsync(Args)
             End With
 

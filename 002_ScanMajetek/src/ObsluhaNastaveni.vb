@@ -53,7 +53,7 @@ Public Class ObsluhaNastaveni
                 If Not temp = "" Then
                     Dim pole = temp.Split(";")
                     With Hlavni
-                        Dim pocet As Int32 = (temp.Split(";")).Count
+                        Dim pocet As Int32 = pole.Length
 
                         ' Checkbox values are converted implicitly from "True"/"False", so other
                         ' text throws.

@@ -6,32 +6,29 @@ Public Class SendMajetek
   Dim chyba As String = ""
 
   Private Sub BGW1_DoWork(ByVal sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BGW1.DoWork
-    ' e.Argument is the four-item array built in g(): index 1 is the reader path and index 3 is
-    ' the cloud-folder flag as text.
-    Dim arg1 As String = e.Argument(1)
-    Dim arg2 As String = e.Argument(2)
-    Dim arg3 As String = e.Argument(3)
+    ' e.Argument is the four-item array built in OdesliMajetek(): index 1 is the reader path and
+    ' index 3 is the cloud-folder flag as text.
+    Dim cesta As String = e.Argument(1)
+    Dim dropBox As String = e.Argument(3)
 
     Try
-      Dim HlForm As Hlavni = My.Forms.Hlavni
-
-      ' Strips a trailing "\data" so that arg1 names the root folder. For example, "E:\scan\data"
+      ' Strips a trailing "\data" so that cesta names the root folder. For example, "E:\scan\data"
       ' becomes "E:\scan". A path shorter than 5 characters throws here and ends in the Catch
       ' below.
-      If arg1.Substring(arg1.Length - 5, 5).ToLower = "\data" Then
-        arg1 = arg1.Substring(0, arg1.Length - 5)
+      If cesta.Substring(cesta.Length - 5, 5).ToLower = "\data" Then
+        cesta = cesta.Substring(0, cesta.Length - 5)
       End If
 
       ' obsah(3) was a Boolean stored as "True" or "False" text, so CBool turns it back into a
       ' Boolean.
-      If CBool(arg3) Then
+      If CBool(dropBox) Then
         'export do dropboxu
-        If Test_dir(arg1, False) Then
+        If Test_dir(cesta, False) Then
 
-          If Not Test_dir(arg1 & "\data", False) Then IO.Directory.CreateDirectory(arg1 & "\data")
-          If Not Test_dir(arg1 & "\archiv", False) Then IO.Directory.CreateDirectory(arg1 & "\archiv")
+          If Not Test_dir(cesta & "\data", False) Then IO.Directory.CreateDirectory(cesta & "\data")
+          If Not Test_dir(cesta & "\archiv", False) Then IO.Directory.CreateDirectory(cesta & "\archiv")
           Dim FolderPodZ = System.IO.Directory.GetCurrentDirectory & "\data"
-          Dim FolderPodKam = arg1 & "\data"
+          Dim FolderPodKam = cesta & "\data"
           If Test_dir(FolderPodZ, False) Then
             Dim Files_dm = IO.Directory.GetFiles(FolderPodZ, "*dm.csv")
             For Each F_p In Files_dm
@@ -50,12 +47,12 @@ Public Class SendMajetek
         'export do readeru
         Dim objShell As New Shell32.Shell()
 
-        If Test_dir(arg1, True) Then
+        If Test_dir(cesta, True) Then
           ' The reader is reached through the Shell namespace rather than System.IO. NameSpace
           ' returns Nothing for a path it cannot resolve.
-          Dim fSreader As Shell32.Folder = objShell.NameSpace(arg1)
-          If Not Test_dir(arg1 & "\data", True) Then fSreader.NewFolder("data", System.Reflection.Missing.Value)
-          fSreader = objShell.NameSpace(arg1 & "\data")
+          Dim fSreader As Shell32.Folder = objShell.NameSpace(cesta)
+          If Not Test_dir(cesta & "\data", True) Then fSreader.NewFolder("data", System.Reflection.Missing.Value)
+          fSreader = objShell.NameSpace(cesta & "\data")
           Dim FolderPodZ = System.IO.Directory.GetCurrentDirectory & "\data"
           Dim fpody As Shell32.Folder = objShell.NameSpace(FolderPodZ)
           If Not IsNothing(fpody) Then
@@ -129,9 +126,8 @@ Public Class SendMajetek
       Exit Sub
     End If
 
-    Dim Hl As Hlavni = My.Forms.Hlavni
     ' The form stays disabled until RunWorkerCompleted or the no-files branch below re-enables it.
-    Hl.Enabled = False
+    Hlavni.Enabled = False
 
     progress.ShowIn(ProgressBarStyle.Marquee, "Odeslání majetku", "Odeslání dat majetku a drobného majetku.", "", "")
 
