@@ -23,6 +23,10 @@ Public Class Ui
     ''' <summary>Runs the action on a new STA thread in a new work folder; rethrows its failure.</summary>
     Public Shared Sub Spust(akce As Action(Of String))
         Dim slozka = NovaSlozka()
+        ' Earlier tests' forms and fonts are finalized now, not while a worker thread draws a
+        ' message box: Mono's drawing library is not safe for both at once.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         Dim chyba As Exception = Nothing
         Zpravy.Clear()
         Odpovedi.Clear()
